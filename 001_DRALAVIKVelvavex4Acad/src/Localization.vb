@@ -1,0 +1,17 @@
+Module Localization
+    Dim strDecimalSeparator As String
+
+    Public Function DecimalSeparator() As String
+
+        If strDecimalSeparator = "" Then
+            ' CStr follows the current culture, so character 2 of 1.3 is the separator.
+            Dim locDbl As Double = 1.3
+            Dim locStr As String = CStr(locDbl)
+            strDecimalSeparator = Mid(locStr, 2, 1)
+        End If
+
+        DecimalSeparator = strDecimalSeparator
+
+    End Function
+
+End Module
