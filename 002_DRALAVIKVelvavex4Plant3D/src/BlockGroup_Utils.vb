@@ -499,7 +499,7 @@ Module BlockGroup_Utils
                         For Each ObjId As ObjectId In myblktbl
                             Dim blkTableRecord As BlockTableRecord = tr.GetObject(ObjId, OpenMode.ForRead)
                             If blkTableRecord.Name = TypeName Then
-                                If Id <> Nothing Then
+                                If Id = Nothing Then
                                     Id = ObjId
                                 ElseIf ObjId.IsErased = False Then
                                     Id = blkTableRecord.ObjectId

@@ -52,8 +52,8 @@ Public Class Commands
                 Dim projectFolder As String = ""
                 Dim drawingFileFullName As String = ""
                 Dim retVal As DwgProject = PnPProjectUtils.DoesCurrentDwgBelongtoCurrentProject(projectFolder, drawingFileFullName)
-                ' Only DwgProject.Internal is accepted. Any other result rejects the drawing.
-                IsDwgOk = (retVal = DwgProject.Internal)
+                ' Only DwgProject.Current is accepted. Any other result rejects the drawing.
+                IsDwgOk = (retVal = DwgProject.Current)
             End If
         Catch ex As System.Exception
 
@@ -123,7 +123,7 @@ Public Class Commands
         End If
 
         Try
-            Dim myPartDialog = New InsPartManDialog
+            Dim myPartDialog = New ExportDialog
             ' Show as Modeless dialog
             Application.ShowModelessDialog(Application.MainWindow.Handle, myPartDialog)
         Catch ex As System.Exception

@@ -131,11 +131,11 @@ Partial Module GlobalDbVar
 
         ' ** READ TYPE 30 RECORDS
         Public Function LiDB_GetType30(ByVal strArtNo As String) As TypeStructs.TYPE30
-            ' This reader looks up its message format by key in a resource set named here by
-            ' string, while the others use typed My.Resources properties. If the key is missing,
+            ' This reader looks up its message format by key in the project's resources, while
+            ' the others use typed My.Resources properties. If the key is missing,
             ' GetString returns Nothing and String.Format throws ArgumentNullException instead of
             ' the intended error.
-            Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager("Velvavex4Plant3D_V19 (2013).Resources", System.Reflection.Assembly.GetExecutingAssembly())
+            Dim resources As System.Resources.ResourceManager = My.Resources.ResourceManager
 
             With LiDB_GetType30
                 Using ldcm As DbCommand = _

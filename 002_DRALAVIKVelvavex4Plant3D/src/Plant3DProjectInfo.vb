@@ -81,7 +81,7 @@ Public Class Plant3DProjectInfo
       Dim DwgName As String = ""
       ' Both ByRef strings are passed in empty; their returned values are not used here.
       Dim MyRetVal As Autodesk.ProcessPower.ProjectManager.DwgProject = PnPProjectUtils.DoesCurrentDwgBelongtoCurrentProject(projectName, DwgName)
-      CurrentDwgBelongsToCurrentProject = (MyRetVal = Autodesk.ProcessPower.ProjectManager.DwgProject.NotAssociatedAtAll)
+      CurrentDwgBelongsToCurrentProject = (MyRetVal = Autodesk.ProcessPower.ProjectManager.DwgProject.Current)
 
     Catch ex As System.Exception
       CurrentDwgBelongsToCurrentProject = False

@@ -144,4 +144,7 @@ Public Class SupportDef
             GlobalFunctions.LogAndPrint(ex)
         End Try
     End Sub
+    Public Shared Function GetInfo(ByRef ConfigNo As Integer, ByRef PipeCenter As Point3d, ByRef SupportOrientation As Vector3d, ByRef ConPoint As Point3d, ByRef ConPointNormal As Vector3d, ByRef ConPoint2 As Point3d, ByRef ConPoint2Normal As Vector3d, ByRef PipeDiameter As Double, ByRef Trapeze2Zoffset As Double, ByRef width As Double, ByRef PipeKind As String, ByRef MarkNo As String) As Integer
+        Return -1
+    End Function
 End Class

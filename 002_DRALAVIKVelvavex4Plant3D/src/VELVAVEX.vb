@@ -445,4 +445,11 @@ Partial Public Class VELVAVEX
 
     End Function
 
+    Protected Shared Sub RunVelvavexOleServer2020(ByVal OldSupOid As ObjectId, ByVal sHangerMarkNo As String,
+                         ByVal ConfigNo As Integer, ByVal PipeCenter As Point3d,
+                         ByVal SupportOrientation As Vector3d, ByVal ConPoint As Point3d,
+                         ByVal ConPointNormal As Vector3d, ByVal ConPoint2 As Point3d, ByVal ConPoint2Normal As Vector3d,
+                         ByVal PipeDiameter As Double, ByVal Trapeze2Zoffset As Double, ByVal width As Double,
+                         ByVal PipeKind As String)
+    End Sub
 End Class

@@ -168,4 +168,46 @@ Partial Module xDataFuncs
     End Function
 
 #End Region
+
+#Region "xData array builders"
+
+    ' The array starts with the application name (code 1001). Each value follows its name, which
+    ' is a string (code 1000), so readers look for the name and take the next item.
+
+    Public Sub initXDataArray4Part()
+        ' The name must be registered in the drawing before the XData can be set.
+        AddRegAppTableRecord(appName_Part)
+        xDataArray = New TypedValue() {New TypedValue(1001, appName_Part)}
+    End Sub
+
+    Public Sub initXDataArray4Support()
+        AddRegAppTableRecord(appName_Support)
+        xDataArray = New TypedValue() {New TypedValue(1001, appName_Support)}
+    End Sub
+
+    Public Sub AddString2XdataArray(name As String, value As String)
+        ReDim Preserve xDataArray(UBound(xDataArray) + 2)
+        xDataArray(UBound(xDataArray) - 1) = New TypedValue(1000, name)
+        xDataArray(UBound(xDataArray)) = New TypedValue(1000, value)
+    End Sub
+
+    Public Sub AddDouble2XdataArray(name As String, value As Double)
+        ReDim Preserve xDataArray(UBound(xDataArray) + 2)
+        xDataArray(UBound(xDataArray) - 1) = New TypedValue(1000, name)
+        xDataArray(UBound(xDataArray)) = New TypedValue(1040, value)
+    End Sub
+
+    Public Sub AddInt2XdataArray(name As String, value As Integer)
+        ReDim Preserve xDataArray(UBound(xDataArray) + 2)
+        xDataArray(UBound(xDataArray) - 1) = New TypedValue(1000, name)
+        xDataArray(UBound(xDataArray)) = New TypedValue(1071, value)
+    End Sub
+
+    Public Sub AddPoint3D2XdataArray(name As String, value As Point3d)
+        ReDim Preserve xDataArray(UBound(xDataArray) + 2)
+        xDataArray(UBound(xDataArray) - 1) = New TypedValue(1000, name)
+        xDataArray(UBound(xDataArray)) = New TypedValue(1010, value)
+    End Sub
+
+#End Region
 End Module

@@ -1,0 +1,3 @@
+Public Class dlg_VelvavexAcadPlugInSettings
+    Inherits System.Windows.Forms.Form
+End Class

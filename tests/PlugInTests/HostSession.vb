@@ -1,0 +1,42 @@
+''' <summary>
+''' Runs the host stand-in with the plug-in, as the README's start command does, feeding it the given
+''' command lines and returning everything it printed.
+''' </summary>
+Public Module HostSession
+
+    Public ReadOnly RepoRoot As String = FindRepoRoot()
+
+    Private Function FindRepoRoot() As String
+        Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
+        While Not File.Exists(Path.Combine(dir, "start.sh"))
+            dir = Path.GetDirectoryName(dir.TrimEnd("/"c))
+        End While
+        Return dir
+    End Function
+
+    ''' <summary>Copies the example Plant project into a fresh folder and returns its path.</summary>
+    Public Function NewProject() As String
+        Dim target As String = Path.Combine(Path.GetTempPath(), "plantproj_" & Guid.NewGuid().ToString("N"))
+        My.Computer.FileSystem.CopyDirectory(Path.Combine(RepoRoot, "example", "Project"), target)
+        Return target
+    End Function
+
+    ''' <summary>Starts the host on the project's drawing, types the lines and returns the transcript.</summary>
+    Public Function Run(project As String, drawing As String, ParamArray lines() As String) As String
+        Dim psi As New ProcessStartInfo("bash", String.Format("""{0}"" --project ""{1}"" ""{2}""", Path.Combine(RepoRoot, "start.sh"), project, drawing))
+        psi.UseShellExecute = False
+        psi.RedirectStandardInput = True
+        psi.RedirectStandardOutput = True
+        psi.RedirectStandardError = True
+        psi.EnvironmentVariables("HOME") = project
+        Using p As Process = Process.Start(psi)
+            Dim errText = p.StandardError.ReadToEndAsync()
+            p.StandardInput.Write(String.Join(vbLf, lines) & vbLf)
+            p.StandardInput.Close()
+            Dim output As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return output & errText.Result
+        End Using
+    End Function
+
+End Module
