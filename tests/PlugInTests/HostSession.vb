@@ -7,7 +7,7 @@ Public Module HostSession
     Public ReadOnly RepoRoot As String = FindRepoRoot()
 
     Private Function FindRepoRoot() As String
-        Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim dir As String = Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location)
         While Not File.Exists(Path.Combine(dir, "start.sh"))
             dir = Path.GetDirectoryName(dir.TrimEnd("/"c))
         End While
