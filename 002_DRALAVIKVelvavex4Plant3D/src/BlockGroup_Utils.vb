@@ -69,12 +69,48 @@ Module BlockGroup_Utils
     End Sub
 
     ''' <summary>
-    ''' Logs the call and passes everything on unchanged.
+    ''' Logs the call and passes everything on unchanged, to the group writer when UseGroup is set.
     ''' </summary>
     Friend Sub AddEntitiesAsSupport(ByVal db As Database, ByVal SupportName As String, ByVal SupportParts() As DralavikSupportClasses_V19.L3DfileFuncs.PartStructure, _
     ByVal InsertPosition As Point3d, ByVal RotZangle As Double, ByVal SupportGeneratedBy As String)
         LogAndPrint(" Sub AddEntitiesAsSupport ")
-        AddEntitiesAsSupportBlock(db, SupportName, SupportParts, InsertPosition, RotZangle, SupportGeneratedBy)
+        If My.VelvavexAcadPlugInSettings.UseGroup Then
+            AddEntitiesAsSupportGroup(db, SupportName, SupportParts, InsertPosition, RotZangle, SupportGeneratedBy)
+        Else
+            AddEntitiesAsSupportBlock(db, SupportName, SupportParts, InsertPosition, RotZangle, SupportGeneratedBy)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Places every part in model space, turned by Zangle (degrees) about Z and moved to
+    ''' InsertPosition, and joins them in a group of this name carrying the DRALAVIK_SUPPORT XData.
+    ''' Errors abort it all and only show a message.
+    ''' </summary>
+    Private Sub AddEntitiesAsSupportGroup(ByVal db As Database, ByVal GroupName As String, ByVal Parts() As DralavikSupportClasses_V19.L3DfileFuncs.PartStructure, ByVal _
+    InsertPosition As Point3d, ByVal Zangle As Double, ByVal SupportGeneratedBy As String)
+        Dim myT As Transaction = db.TransactionManager.StartTransaction()
+        Try
+            Dim blkTbl As BlockTable = myT.GetObject(db.BlockTableId, OpenMode.ForRead)
+            Dim CurrentSpace As BlockTableRecord = myT.GetObject(blkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+            Dim group_dict As DBDictionary = myT.GetObject(db.GroupDictionaryId, OpenMode.ForWrite)
+            Dim grp As New Group
+            group_dict.SetAt(GroupName, grp)
+            myT.AddNewlyCreatedDBObject(grp, True)
+            Dim ToSupport As Matrix3d = Matrix3d.Displacement(InsertPosition.GetAsVector) * Matrix3d.Rotation(Zangle * (PI / 180), Vector3d.ZAxis, Point3d.Origin)
+            For Each part As DralavikSupportClasses_V19.L3DfileFuncs.PartStructure In Parts
+                Dim curEntity As Entity = MakePartBlock(part, db, myT)
+                curEntity.TransformBy(ToSupport)
+                grp.Append(CurrentSpace.AppendEntity(curEntity))
+                myT.AddNewlyCreatedDBObject(curEntity, True)
+            Next
+            grp.XData = xDataFuncs.XdataForDralavikSupport(SupportGeneratedBy)
+            myT.Commit()
+        Catch ex As System.Exception
+            myT.Abort()
+            ShowExceptionMessage(ex)
+        Finally
+            myT.Dispose()
+        End Try
     End Sub
 
     ''' <summary>
@@ -728,15 +764,35 @@ Module BlockGroup_Utils
 
     End Sub
 
-    ''' <summary>
-    ''' Only block definitions are checked here; groups are not looked up.
-    ''' </summary>
     Friend Function BlockOrGroupExists(ByVal Name As String) As Boolean
-        Return BlockExist(Name)
+        Return BlockExist(Name) OrElse GetGroup(Name) IsNot Nothing
     End Function
 
+    ''' <summary>
+    ''' A group of this name is checked for the application name DRALAVIK_SUPPORT in its XData,
+    ''' otherwise the block of this name.
+    ''' </summary>
     Friend Function IsDralavikSupport(ByVal SupportName As String) As Boolean
-        Return IsBlockDralavikSupport(SupportName)
+        Dim grp As DBObject = GetGroup(SupportName)
+        If grp Is Nothing Then Return IsBlockDralavikSupport(SupportName)
+        If grp.XData IsNot Nothing Then
+            For Each x As TypedValue In grp.XData
+                If x.TypeCode = 1001 AndAlso x.Value.ToString = "DRALAVIK_SUPPORT" Then Return True
+            Next
+        End If
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' The group of this name in the group dictionary, or Nothing.
+    ''' </summary>
+    Friend Function GetGroup(ByVal GroupName As String) As DBObject
+        Using tr As Transaction = HostApplicationServices.WorkingDatabase.TransactionManager.StartTransaction()
+            Dim group_dict As DBDictionary = tr.GetObject(HostApplicationServices.WorkingDatabase.GroupDictionaryId, OpenMode.ForRead)
+            GetGroup = Nothing
+            If group_dict.Contains(GroupName) Then GetGroup = tr.GetObject(group_dict.GetAt(GroupName), OpenMode.ForRead)
+            tr.Commit()
+        End Using
     End Function
 
 

@@ -39,6 +39,7 @@ Partial Class ExportDialog
         Me.tbLdim = New System.Windows.Forms.TextBox()
         Me.cbArtNo = New System.Windows.Forms.ComboBox()
         Me.btnCreate_DWGs = New System.Windows.Forms.Button()
+        Me.btnInsertPart = New System.Windows.Forms.Button()
         Me.chkbPartStartCurrent = New System.Windows.Forms.CheckBox()
         Me.cbOnlyCurrPrdGrp = New System.Windows.Forms.CheckBox()
         Me.chkbTypeStartCurrent = New System.Windows.Forms.CheckBox()
@@ -190,6 +191,16 @@ Partial Class ExportDialog
         Me.btnCreate_DWGs.Font = Nothing
         Me.btnCreate_DWGs.Name = "btnCreate_DWGs"
         Me.btnCreate_DWGs.UseVisualStyleBackColor = True
+        '
+        'btnInsertPart
+        '
+        Me.btnInsertPart.AccessibleDescription = Nothing
+        Me.btnInsertPart.AccessibleName = Nothing
+        resources.ApplyResources(Me.btnInsertPart, "btnInsertPart")
+        Me.btnInsertPart.BackgroundImage = Nothing
+        Me.btnInsertPart.Font = Nothing
+        Me.btnInsertPart.Name = "btnInsertPart"
+        Me.btnInsertPart.UseVisualStyleBackColor = True
         '
         'chkbPartStartCurrent
         '
@@ -400,6 +411,7 @@ Partial Class ExportDialog
         Me.Controls.Add(Me.chkbOnlyCurrPart)
         Me.Controls.Add(Me.chkbPartStartCurrent)
         Me.Controls.Add(Me.btnCreate_DWGs)
+        Me.Controls.Add(Me.btnInsertPart)
         Me.Controls.Add(Me.cbOnlyCurrPrdGrp)
         Me.Controls.Add(Me.Button1)
         Me.Controls.Add(Me.chkbTypeStartCurrent)
@@ -441,6 +453,7 @@ Partial Class ExportDialog
     Friend WithEvents tbLdim As System.Windows.Forms.TextBox
     Friend WithEvents cbArtNo As System.Windows.Forms.ComboBox
     Friend WithEvents btnCreate_DWGs As System.Windows.Forms.Button
+    Friend WithEvents btnInsertPart As System.Windows.Forms.Button
     Friend WithEvents chkbPartStartCurrent As System.Windows.Forms.CheckBox
     Friend WithEvents cbOnlyCurrPrdGrp As System.Windows.Forms.CheckBox
     Friend WithEvents chkbTypeStartCurrent As System.Windows.Forms.CheckBox

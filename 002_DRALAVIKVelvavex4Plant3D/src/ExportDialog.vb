@@ -668,10 +668,14 @@ Err_cbType_SelectedIndexChanged:
     End Sub
 
 
+    Private Sub btnInsertPart_Click(sender As System.Object, e As System.EventArgs) Handles btnInsertPart.Click
+        btnInsertPart_Click(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database)
+    End Sub
+
     ''' <summary>
-    ''' Builds the selected part with the current dimensions and adds it at the origin of model
-    ''' space in db. Returns without adding anything when a required input is missing or the part
-    ''' number is not in the list.
+    ''' Builds the selected part with the current dimensions and adds it to model space in db, at
+    ''' the point picked with DralavikPartJig, or at the origin in the batch export. Returns without
+    ''' adding anything when a required input is missing or the part number is not in the list.
     ''' </summary>
     Private Sub btnInsertPart_Click(ByVal db As Database)
         Dim inm As String
@@ -764,6 +768,20 @@ Err_cbType_SelectedIndexChanged:
         If cbType.Text = "TYPE27.9.." Then LiEMass = LiBreiteEing
 
         Dim rv1 As Autodesk.AutoCAD.DatabaseServices.Solid3d = LiPart.CreateLipart(inm)
+
+        ' Outside the batch export the user drags a copy to the insertion point; the picked point
+        ' (drawing units) becomes the position in millimetres. Cancelling inserts nothing.
+        If Not BatchMode And rv1 IsNot Nothing Then
+            Dim jig As New DralavikPartJig(rv1.Clone, inm, Autodesk.AutoCAD.Geometry.Point3d.Origin)
+            If Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor.Drag(jig).Status <> Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
+                rv1.Dispose()
+                If fout Then Me.Show()
+                Exit Sub
+            End If
+            t.x = jig.GetPosition.X * AcadUnits2MM(db)
+            t.y = jig.GetPosition.Y * AcadUnits2MM(db)
+            t.z = jig.GetPosition.Z * AcadUnits2MM(db)
+        End If
 
         ' Nothing back means no geometry; the message is shown and db stays unchanged.
         If (rv1 Is Nothing) Then

@@ -64,6 +64,12 @@ Public Class LiJig_ConPointBottomCenter
         End Try
 
     End Function
+    Public ReadOnly Property ConPtDir() As Vector3d
+        Get
+            Return m_BuildDir
+        End Get
+    End Property
+
     ''' <summary>
     ''' Property to save and get bottom center point
     ''' </summary>
@@ -74,6 +80,45 @@ Public Class LiJig_ConPointBottomCenter
     End Property
 
     Dim lastpt As Autodesk.AutoCAD.Geometry.Point3d = Nothing
+
+    ''' <summary>
+    ''' Each sample converts the cursor to the pipe-local frame; a height within min_Z and max_Z
+    ''' gives the bottom center point straight below the pipe center.
+    ''' </summary>
+    Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
+        Dim PPRES As PromptPointResult
+        Dim last_pt As Point3d = Point3d.Origin
+        Try
+            SamplerCallCounter += 1
+            GlobalFunctions.LogAndPrint("LiJig_ConPointBottomCenter.Sampler: call counter = " + SamplerCallCounter.ToString + vbCrLf)
+            last_pt = lastpt
+            PPRES = prompts.AcquirePoint(jigOpt)
+            If PPRES.Status = PromptStatus.Keyword Then
+                If PPRES.StringResult = "X" Then
+                    m_BuildDir = Vector3d.XAxis
+                ElseIf PPRES.StringResult = "Y" Then
+                    m_BuildDir = Vector3d.YAxis
+                End If
+                Return SamplerStatus.OK
+            ElseIf PPRES.Status = PromptStatus.OK Then
+                If (lastpt - last_pt).Length < 0.001 Then
+                    Return SamplerStatus.NoChange
+                End If
+                Dim NewYv As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
+                Dim PtLocal As Point3d = lastpt.TransformBy(Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, NewYv, Vector3d.ZAxis, Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis))
+                If (PtLocal.Z < m_min_z) Or (m_max_z < PtLocal.Z) Then
+                    Return SamplerStatus.NoChange
+                End If
+                ' the template draws the support down to -SupportEdim
+                m_SupportEdim = -PtLocal.Z
+                m_BottomCenterPoint = New Point3d(0, 0, PtLocal.Z).TransformBy(Matrix3d.AlignCoordinateSystem(Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis, m_PipeCenterPoint, m_SupportOri, NewYv, Vector3d.ZAxis))
+                Return SamplerStatus.OK
+            End If
+        Catch ex As System.Exception
+            GlobalFunctions.LogAndPrint(ex)
+        End Try
+        Return SamplerStatus.Cancel
+    End Function
 
     Protected Sub MyPointMonitorEventHandler(ByVal sender As Object, ByVal e As PointMonitorEventArgs)
         ' Without a computed point there is nothing to measure.

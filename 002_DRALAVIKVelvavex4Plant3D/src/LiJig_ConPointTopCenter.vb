@@ -83,7 +83,54 @@ Public Class LiJig_ConPointTopCenter
     End Function
 
 
+    ''' <summary>
+    ''' Each sample converts the cursor to the pipe-local frame; a height within Min_Z and Max_Z
+    ''' gives the top center point straight above the pipe center.
+    ''' </summary>
+    Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
+
+        Dim PPRES As PromptPointResult
+        Dim last_pt As Point3d = Point3d.Origin
+        Try
+            SamplerCallCounter += 1
+            ' get new position
+            LogAndPrint("LiJig_ConPointTopCenter.Sampler: call counter = " + SamplerCallCounter.ToString + vbCrLf)
+            last_pt = lastpt
+            PPRES = prompts.AcquirePoint(jigOpt)
+            If PPRES.Status = PromptStatus.Keyword Then
+                If PPRES.StringResult = "X" Then
+                    m_BuildDir = Vector3d.XAxis
+                ElseIf PPRES.StringResult = "Y" Then
+                    m_BuildDir = Vector3d.YAxis
+                End If
+                Return SamplerStatus.OK
+            ElseIf PPRES.Status = PromptStatus.OK Then
+                ' does position differ from previous?
+                If (lastpt - last_pt).Length < 0.001 Then
+                    Return SamplerStatus.NoChange
+                End If
+                Dim Y_Dir As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
+                Dim PtLocal As Point3d = lastpt.TransformBy(Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, Y_Dir, Vector3d.ZAxis, Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis))
+                If (PtLocal.Z < m_Min_Z) Or (m_Max_Z < PtLocal.Z) Then
+                    Return SamplerStatus.NoChange
+                End If
+                m_SupportEdim = PtLocal.Z
+                m_TopCenterPoint = New Point3d(0, 0, PtLocal.Z).TransformBy(Matrix3d.AlignCoordinateSystem(Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis, m_PipeCenterPoint, m_SupportOri, Y_Dir, Vector3d.ZAxis))
+                Return SamplerStatus.OK
+            End If
+        Catch Ex As System.Exception
+            LogAndPrint(Ex)
+        End Try
+        Return SamplerStatus.Cancel
+    End Function
+
     '************************************************************************************************************
+
+    Public ReadOnly Property ConPtDir() As Vector3d
+        Get
+            Return m_BuildDir
+        End Get
+    End Property
 
     Public ReadOnly Property TopCenterPoint() As Point3d
         Get

@@ -116,6 +116,56 @@ Public Class LiJig_ConPointTopCenter_Conf5
 
 
     ''' <summary>
+    ''' Each sample converts the picked point to the pipe-local frame; a height within Min_Z and
+    ''' Max_Z gives the top center point straight above the pipe center.
+    ''' </summary>
+    Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
+
+        Dim PPRES As PromptPointResult
+        Dim last_pt As Point3d = Point3d.Origin
+        Try
+            SamplerCallCounter += 1
+            ' get new position
+            LogAndPrint("LiJig_ConPointTopCenter_Conf5.Sampler: call counter = " + SamplerCallCounter.ToString + vbCrLf)
+            last_pt = lastpt
+            PPRES = prompts.AcquirePoint(jigOpt)
+            If PPRES.Status = PromptStatus.Keyword Then
+                If PPRES.StringResult = "X" Then
+                    m_BuildDir = Vector3d.XAxis
+                ElseIf PPRES.StringResult = "Y" Then
+                    m_BuildDir = Vector3d.YAxis
+                End If
+                Return SamplerStatus.OK
+            ElseIf PPRES.Status = PromptStatus.OK Then
+                ' this jig has no point monitor, the picked point is taken directly
+                lastpt = PPRES.Value
+                If (lastpt - last_pt).Length < 0.001 Then
+                    Return SamplerStatus.NoChange
+                End If
+                Dim X_Direction As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
+                Dim PtLocal1 As Point3d = lastpt.TransformBy(Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, X_Direction, Vector3d.ZAxis,
+                                                                                             Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis))
+                If (PtLocal1.Z < m_Min_Z) Or (m_Max_Z < PtLocal1.Z) Then
+                    Return SamplerStatus.NoChange
+                End If
+                m_SupportEdim = PtLocal1.Z
+                m_TopCenterPoint = New Point3d(0, 0, PtLocal1.Z).TransformBy(Matrix3d.AlignCoordinateSystem(Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis,
+                                                                                                            m_PipeCenterPoint, m_SupportOri, X_Direction, Vector3d.ZAxis))
+                Return SamplerStatus.OK
+            End If
+        Catch Ex As System.Exception
+            LogAndPrint(Ex)
+        End Try
+        Return SamplerStatus.Cancel
+    End Function
+
+    Public ReadOnly Property ConPtDir() As Vector3d
+        Get
+            Return m_BuildDir
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Property to get the top center point
     ''' </summary>
     ''' <value>top center point</value>
@@ -355,7 +405,7 @@ Public Class LiJig_ConPoint1_Conf4
             SamplerCallCounter += 1
             ' get new position
             LogAndPrint("LiJig_ConPoint.Sampler: call counter = " + SamplerCallCounter.ToString + vbCrLf)
-            lastpt = last_pt
+            last_pt = lastpt
             PPRES = prompts.AcquirePoint(jigOpt)
             If PPRES.Status = PromptStatus.Keyword Then
                 ' if keyword, get new point within command, jig does not sample!

@@ -211,6 +211,58 @@ Public Class LiJig_PipeCenter
 
     End Sub
 
+    ''' <summary>
+    ''' A keyword changes the pipe kind, the orientation or the configuration and renews the
+    ''' keywords; a point is taken as the point monitor has put it on the pipe axis.
+    ''' </summary>
+    Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
+
+        Dim PPRES As PromptPointResult
+        Dim last_pt As Point3d = m_PipeCenterPoint
+        Try
+            PPRES = prompts.AcquirePoint(jigOpt)
+            If PPRES.Status = PromptStatus.Keyword Then
+                Select Case PPRES.StringResult
+                    Case "Pipe"
+                        ' StartJig ends the jig, the caller asks for the pipe
+                    Case "FRee"
+                        m_PipeOid = Nothing
+                        m_Pipe = Nothing
+                        m_PipeKind = "H"
+                        m_PipeOri = "X"
+                    Case "Vertical"
+                        m_PipeKind = "V"
+                    Case "Horizontal"
+                        m_PipeKind = "H"
+                    Case "X", "Y"
+                        m_PipeOri = PPRES.StringResult
+                    Case Else
+                        m_ConfigNo = CInt(PPRES.StringResult)
+                End Select
+                ' without a pipe (or at a vertical one) the orientation follows the X or Y keyword
+                If m_PipeOid = Nothing Or m_PipeKind = "V" Then
+                    If m_PipeOri = "Y" Then
+                        m_SupportOri = Vector3d.YAxis
+                    Else
+                        m_SupportOri = Vector3d.XAxis
+                    End If
+                    m_RotMat = Matrix3d.AlignCoordinateSystem(Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis, Point3d.Origin, m_SupportOri, Vector3d.ZAxis.CrossProduct(m_SupportOri), Vector3d.ZAxis)
+                End If
+                Me.CreateJigOptKeywords()
+                Return SamplerStatus.OK
+            ElseIf PPRES.Status = PromptStatus.OK Then
+                ' does position differ from previous?
+                If (m_PipeCenterPoint - last_pt).Length < 0.001 Then
+                    Return SamplerStatus.NoChange
+                End If
+                Return SamplerStatus.OK
+            End If
+        Catch Ex As System.Exception
+            LogAndPrint(Ex)
+        End Try
+        Return SamplerStatus.Cancel
+    End Function
+
     '************************************************************************************************************
 
     Public ReadOnly Property PipeCenterPoint() As Point3d
@@ -234,6 +286,18 @@ Public Class LiJig_PipeCenter
     Public ReadOnly Property RotationMatrix() As Matrix3d
         Get
             Return m_RotMat
+        End Get
+    End Property
+
+    Public ReadOnly Property PipeKind() As String
+        Get
+            Return m_PipeKind
+        End Get
+    End Property
+
+    Public ReadOnly Property PipeOid() As ObjectId
+        Get
+            Return m_PipeOid
         End Get
     End Property
 

@@ -144,7 +144,153 @@ Public Class SupportDef
             GlobalFunctions.LogAndPrint(ex)
         End Try
     End Sub
+    ''' <summary>
+    ''' Asks for the pipe (LICADmod, ConfigNo -1: first for the DRALAVIK support to modify), then
+    ''' for the pipe center and the building connection points of the configuration. Returns 0
+    ''' when all points are given, otherwise the result of the jig that was left.
+    ''' </summary>
     Public Shared Function GetInfo(ByRef ConfigNo As Integer, ByRef PipeCenter As Point3d, ByRef SupportOrientation As Vector3d, ByRef ConPoint As Point3d, ByRef ConPointNormal As Vector3d, ByRef ConPoint2 As Point3d, ByRef ConPoint2Normal As Vector3d, ByRef PipeDiameter As Double, ByRef Trapeze2Zoffset As Double, ByRef width As Double, ByRef PipeKind As String, ByRef MarkNo As String) As Integer
-        Return -1
+        Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Dim acCurDb As Database = acDoc.Database
+        Dim ed As Editor = acDoc.Editor
+        ' the limits of the jigs are given in millimetres
+        Dim mm As Double = UnitConverter.AcadUnits2MM(acCurDb)
+
+        GlobObjects.SelectedPipeOid = Nothing
+        GlobObjects.SelectedSupportOid = Nothing
+        MarkNo = ""
+        Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
+            If ConfigNo = -1 Then
+                ' LICADmod: the hanger mark is read from the XData of the support's block
+                Dim peoSupport As New PromptEntityOptions(vbCrLf & "Select the DRALAVIK support to modify: ")
+                peoSupport.SetRejectMessage(vbCrLf & "This is not a DRALAVIK support.")
+                peoSupport.AddAllowedClass(GetType(SupportClasses.DRALAVIK_Support), True)
+                Dim perSupport As PromptEntityResult = ed.GetEntity(peoSupport)
+                If perSupport.Status <> PromptStatus.OK Then
+                    Return 1
+                End If
+                Dim Spt As Support = acTrans.GetObject(perSupport.ObjectId, OpenMode.ForRead)
+                Dim rb As ResultBuffer = acTrans.GetObject(Spt.SymbolId, OpenMode.ForRead).XData
+                If rb IsNot Nothing Then
+                    Dim tvs As TypedValue() = rb.AsArray
+                    For i As Integer = 0 To tvs.Length - 2
+                        If tvs(i).TypeCode = DxfCode.ExtendedDataAsciiString AndAlso tvs(i).Value.ToString = "Hangermark" Then
+                            MarkNo = tvs(i + 1).Value.ToString
+                            Exit For
+                        End If
+                    Next
+                End If
+                GlobObjects.SelectedSupportOid = perSupport.ObjectId
+            End If
+
+            ' Enter places the support freely
+            Dim peoPipe As New PromptEntityOptions(vbCrLf & "Select the pipe <free>: ")
+            peoPipe.SetRejectMessage(vbCrLf & "This is not a pipe.")
+            peoPipe.AddAllowedClass(GetType(Pipe), True)
+            peoPipe.AllowNone = True
+            Dim perPipe As PromptEntityResult = ed.GetEntity(peoPipe)
+            If perPipe.Status = PromptStatus.OK Then
+                GlobObjects.SelectedPipeOid = perPipe.ObjectId
+            ElseIf perPipe.Status <> PromptStatus.None Then
+                Return 1
+            End If
+
+            Dim PipeJig As New LiJig_PipeCenter(ConfigNo, acDoc, ed, acCurDb, acTrans, GlobObjects.SelectedPipeOid)
+            Dim ret As Integer = PipeJig.StartJig()
+            ' The keyword Pipe asks for the pipe again; LICADmod needs a configuration keyword.
+            While ret = -1 Or (ret = 0 And PipeJig.ConfigNo < 1)
+                If ret = -1 Then
+                    perPipe = ed.GetEntity(peoPipe)
+                    If perPipe.Status = PromptStatus.OK Then
+                        GlobObjects.SelectedPipeOid = perPipe.ObjectId
+                    ElseIf perPipe.Status <> PromptStatus.None Then
+                        Return 1
+                    End If
+                    PipeJig = New LiJig_PipeCenter(PipeJig.ConfigNo, acDoc, ed, acCurDb, acTrans, GlobObjects.SelectedPipeOid)
+                End If
+                ret = PipeJig.StartJig()
+            End While
+            If ret <> 0 Then
+                Return ret
+            End If
+            ConfigNo = PipeJig.ConfigNo
+            PipeKind = PipeJig.PipeKind
+            PipeCenter = PipeJig.PipeCenterPoint
+            SupportOrientation = PipeJig.SupportOrientation
+            ' the keyword FRee leaves the pipe
+            GlobObjects.SelectedPipeOid = PipeJig.PipeOid
+            If GlobObjects.SelectedPipeOid = Nothing Then
+                ' the size the jigs draw
+                PipeDiameter = 300 / mm
+            Else
+                Dim myPipe As Pipe = acTrans.GetObject(GlobObjects.SelectedPipeOid, OpenMode.ForRead)
+                PipeDiameter = myPipe.OuterDiameter
+            End If
+            Dim r As Double = PipeDiameter * mm / 2
+
+            ' Limits in mm of the project: a connection lies at least 200 above (100 below) the pipe
+            ' surface and at most 20 m away; a trapeze reaches 50 to 3000 beside the pipe axis.
+            Select Case ConfigNo
+                Case 1
+                    Dim TopJig As New LiJig_ConPointTopCenter(ConfigNo, PipeKind, acDoc, ed, acCurDb, acTrans, PipeCenter, SupportOrientation, PipeDiameter, PipeJig.RotationMatrix, r + 200, 20000)
+                    If Not TopJig.StartJig() Then
+                        Return 1
+                    End If
+                    ConPoint = TopJig.TopCenterPoint
+                    ConPointNormal = TopJig.ConPtDir
+                Case 2, 3
+                    Dim BottomJig As New LiJig_ConPointBottomCenter(ConfigNo, PipeKind, acDoc, ed, acCurDb, acTrans, PipeCenter, SupportOrientation, PipeDiameter, PipeJig.RotationMatrix, -20000, -(r + 100))
+                    If Not BottomJig.StartJig() Then
+                        Return 1
+                    End If
+                    ConPoint = BottomJig.BottomCenterPoint
+                    ConPointNormal = BottomJig.ConPtDir
+                Case 4
+                    Dim ConJig1 As New LiJig_ConPoint1_Conf4(ConfigNo, PipeKind, acDoc, ed, acCurDb, acTrans, PipeCenter, SupportOrientation, PipeDiameter, PipeJig.RotationMatrix, r + 50, 3000, r + 200, 20000)
+                    If Not ConJig1.StartJig() Then
+                        Return 1
+                    End If
+                    ConPoint = ConJig1.ConPoint1
+                    ConPointNormal = ConJig1.ConPtDir
+                    width = ConJig1.Width
+                    Dim ConJig2 As New LiJig_ConPoint2_Conf4(ConfigNo, PipeKind, acDoc, ed, acCurDb, acTrans, PipeCenter, ConPoint, SupportOrientation, PipeDiameter, PipeJig.RotationMatrix, width * mm, r + 200, 20000, ConJig1.SupportEdim * mm)
+                    If Not ConJig2.StartJig() Then
+                        Return 1
+                    End If
+                    ConPoint2 = ConJig2.ConPoint2
+                    ConPoint2Normal = ConJig2.ConPtDir
+                Case 5
+                    Dim EdgeJig As New LiJig_TrapezeEdgePoint_Conf5(ConfigNo, PipeKind, acDoc, ed, acCurDb, acTrans, PipeCenter, SupportOrientation, PipeDiameter, PipeJig.RotationMatrix, r + 50, 3000, r + 200, 20000)
+                    If Not EdgeJig.StartJig() Then
+                        Return 1
+                    End If
+                    ConPoint2 = EdgeJig.TrapezeEdgePoint
+                    ConPoint2Normal = EdgeJig.ConPtDir
+                    width = EdgeJig.Width
+                    Trapeze2Zoffset = ConPoint2.Z - PipeCenter.Z
+                    Dim TopJig5 As New LiJig_ConPointTopCenter_Conf5(ConfigNo, PipeKind, acDoc, ed, acCurDb, acTrans, PipeCenter, SupportOrientation, PipeDiameter, PipeJig.RotationMatrix, Trapeze2Zoffset, width, Trapeze2Zoffset * mm + 200, 20000)
+                    If Not TopJig5.StartJig() Then
+                        Return 1
+                    End If
+                    ConPoint = TopJig5.TopCenterPoint
+                    ConPointNormal = TopJig5.ConPtDir
+            End Select
+
+            GlobalVars.Supportdata.Hangermark = MarkNo
+            GlobalVars.Supportdata.PipeCenter = PipeCenter
+            GlobalVars.Supportdata.Xcoor = PipeCenter.X
+            GlobalVars.Supportdata.Ycoor = PipeCenter.Y
+            GlobalVars.Supportdata.Zcoor = PipeCenter.Z
+            GlobalVars.Supportdata.Zangle = System.Math.Atan2(SupportOrientation.Y, SupportOrientation.X) * 180 / System.Math.PI
+            GlobalVars.Supportdata.height = ConPoint.Z - PipeCenter.Z
+            GlobalVars.Supportdata.breiteEingabe = width
+            If ConfigNo >= 4 Then
+                GlobalVars.Supportdata.ConnectionPoints = New Point3d() {ConPoint, ConPoint2}
+            Else
+                GlobalVars.Supportdata.ConnectionPoints = New Point3d() {ConPoint}
+            End If
+            acTrans.Commit()
+        End Using
+        Return 0
     End Function
 End Class

@@ -451,5 +451,83 @@ Partial Public Class VELVAVEX
                          ByVal ConPointNormal As Vector3d, ByVal ConPoint2 As Point3d, ByVal ConPoint2Normal As Vector3d,
                          ByVal PipeDiameter As Double, ByVal Trapeze2Zoffset As Double, ByVal width As Double,
                          ByVal PipeKind As String)
+        Dim sMethod = System.Reflection.MethodBase.GetCurrentMethod().Name 'Set the method name here
+        Dim sType = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName
+        LogAndPrint(sType & "." & sMethod & " started")
+
+        Dim SupportOle As Object = Nothing
+        Dim retval As Integer = -9999
+        Dim sL3Dfile As String = ""
+        Dim doc As Document = Application.DocumentManager.MdiActiveDocument
+        Dim ed As Editor = doc.Editor
+        ' VELVAVEX gets the geometry in millimetres
+        Dim mm As Double = UnitConverter.AcadUnits2MM(doc.Database)
+
+        ' 0: VELVAVEX has no such configuration, which GetInfo lets through only for a vertical pipe
+        Dim VelvavexConfigNo As Integer = TranslateConfigNo(ConfigNo, PipeKind)
+        If VelvavexConfigNo = 0 Then
+            ed.WriteMessage(ControlChars.CrLf & String.Format(My.Resources.VerticalPipeSupportWithConfigNoX0NotPossib, ConfigNo.ToString))
+            Exit Sub
+        End If
+
+        Try
+            SupportOle = CreateObject("velvavex2010.Application")
+            BringVelvavexWindowToFront()
+            ' An empty hanger mark makes a new support; VELVAVEX gives back its mark and its L3D file.
+            retval = SupportOle.DesignSupport(sHangerMarkNo, "", ProjectDirectory, VelvavexConfigNo,
+                                              New Double() {PipeCenter.X * mm, PipeCenter.Y * mm, PipeCenter.Z * mm},
+                                              New Double() {SupportOrientation.X, SupportOrientation.Y, SupportOrientation.Z},
+                                              New Double() {ConPoint.X * mm, ConPoint.Y * mm, ConPoint.Z * mm},
+                                              New Double() {ConPointNormal.X, ConPointNormal.Y, ConPointNormal.Z},
+                                              New Double() {ConPoint2.X * mm, ConPoint2.Y * mm, ConPoint2.Z * mm},
+                                              New Double() {ConPoint2Normal.X, ConPoint2Normal.Y, ConPoint2Normal.Z},
+                                              PipeDiameter * mm, Trapeze2Zoffset * mm, width * mm, sL3Dfile)
+
+            Select Case retval
+                Case 0
+                    ' LICADmod: the old support and its block make room for the new one
+                    If OldSupOid <> Nothing Then
+                        Dim BlockName As String
+                        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+                            Dim OldSupport As Autodesk.ProcessPower.PnP3dObjects.Support = tr.GetObject(OldSupOid, OpenMode.ForWrite)
+                            BlockName = CType(tr.GetObject(OldSupport.SymbolId, OpenMode.ForRead), BlockTableRecord).Name
+                            OldSupport.Erase()
+                            tr.Commit()
+                        End Using
+                        DeleteBlock(BlockName)
+                    End If
+                    L3DfileFuncs.ProcessL3D2020(sL3Dfile, True, "VELVAVEX_OLE")
+                Case 1
+                    ed.WriteMessage(ControlChars.CrLf & My.Resources.WarningSupportDoesnTExistInTheVELVAVEXProject)
+                Case -1
+                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorVELVAVEXProjectDirectoryDoesnTExist)
+                Case -2
+                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorVELVAVEXProjectDirectoryNotSpecified)
+                Case -3
+                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorVELVAVEXDrawingNumberNotSpecified)
+                Case -4
+                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorVELVAVEXDrawingNumberHasWrongFormat)
+
+                Case -94
+                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorFileKonstz8DbDoesnTExistInVELVAVEXProjec)
+                Case -95
+                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorFileKonstr8DbDoesnTExistInVELVAVEXProjec)
+                Case -96
+                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorFileKonbtl8DbDoesnTExistInVELVAVEXProjec)
+                Case -97
+                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorFileKonetr8DbDoesnTExistInVELVAVEXProjec)
+                Case -98
+                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorCheckIfSupportExistFailed)
+                Case -99
+                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorDuringDeletionOfSupportInVELVAVEX)
+
+                Case Else
+                    ed.WriteMessage(ControlChars.CrLf & String.Format(My.Resources.UnknownErrorX0Occured, retval.ToString))
+            End Select
+        Catch ex As System.Exception
+            ShowExceptionMessage(ex)
+        Finally
+            MyReleaseComObject(SupportOle)
+        End Try
     End Sub
 End Class

@@ -1,8 +1,9 @@
 ' Stand-in console host (not the real product), written for this project: loads a plug-in assembly into the
 ' AcadStandIn API and runs typed command lines.
 '   AcadHost <plug-in.dll> [--project <folder>] [--load <dll>]... [<drawing file>]
-' Host commands: NEW, OPEN <path>, SAVE [<path>], CLOSE, ERASE <handle>..., LIST, -VIEW <name>, QUIT;
+' Host commands: NEW, OPEN <path>, SAVE [<path>], CLOSE, ERASE <handle>..., LIST, -VIEW <name>, ZOOM <how>, QUIT;
 ' any other word is a plug-in command (case-insensitive); words after it answer its first prompts.
+' While a plug-in window is open, lines starting with "@" drive it (see AcadStandIn/DialogDriver.vb).
 
 Imports System.Globalization
 Imports System.Reflection
@@ -26,7 +27,14 @@ Module Program
         t.SetApartmentState(ApartmentState.STA)
         t.Start()
         t.Join()
-        Environment.Exit(s_exitCode)
+        ' Ends the process at once: under Mono, detaching the catalog's pooled embedded Firebird
+        ' connection at a normal exit can hang (the plug-in has saved its settings in Terminate).
+        Console.Out.Flush()
+        _exit(s_exitCode)
+    End Sub
+
+    <Runtime.InteropServices.DllImport("libc")>
+    Private Sub _exit(status As Integer)
     End Sub
 
     Private Function Run(args As String()) As Integer
@@ -51,15 +59,18 @@ Module Program
             Return 2
         End If
 
-        Dim pluginDir As String = IO.Path.GetDirectoryName(IO.Path.GetFullPath(plugin))
+        ' Assemblies the plug-in and the --load dlls bring along (e.g. System.Resources.Extensions for their
+        ' resources) lie in their own folders, not the host's.
+        Dim dirs As List(Of String) = loads.Concat({plugin}).Select(Function(p) IO.Path.GetDirectoryName(IO.Path.GetFullPath(p))).Distinct().ToList()
         AddHandler AppDomain.CurrentDomain.AssemblyResolve,
             Function(sender, e)
                 Dim name As String = New AssemblyName(e.Name).Name
                 Dim loaded As Assembly = AppDomain.CurrentDomain.GetAssemblies().FirstOrDefault(Function(a) a.GetName().Name = name)
                 If loaded IsNot Nothing Then Return loaded
-                Dim file As String = IO.Path.Combine(pluginDir, name & ".dll")
-                Return If(IO.File.Exists(file), Assembly.LoadFrom(file), Nothing)
+                Dim file As String = dirs.Select(Function(d) IO.Path.Combine(d, name & ".dll")).FirstOrDefault(AddressOf IO.File.Exists)
+                Return If(file IsNot Nothing, Assembly.LoadFrom(file), Nothing)
             End Function
+        DialogDriver.Start()
         For Each l As String In loads
             Assembly.LoadFrom(IO.Path.GetFullPath(l))
         Next
@@ -174,6 +185,7 @@ Module Program
                     Host.Print("Saved " & doc.Name)
                 Case "CLOSE" : Host.CloseDrawing(doc)
                 Case "VIEW", "-VIEW" : Host.SetView(doc, If(rest = "", AskLine("View name: "), rest))
+                Case "ZOOM" : Host.SetView(doc, "zoom " & rest) : Host.Print("View: zoom " & rest)
                 Case "ERASE" : EraseCommand(doc, words.Skip(1).ToList())
                 Case "LIST" : ListCommand(doc)
                 Case Else
@@ -293,6 +305,7 @@ Module Program
             If xd IsNot Nothing Then Host.Print("  xdata: " & String.Join(" ", xd.AsArray().Select(Function(tv) tv.TypeCode & ":" & XValue(tv.Value))))
             Dim plant As String = Host.PlantInfo(e)
             If plant <> "" Then Host.Print("  plant: " & plant)
+            HostListBlock.Lines(e).ForEach(AddressOf Host.Print)
         Next
     End Sub
 

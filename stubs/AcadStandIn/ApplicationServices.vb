@@ -1,6 +1,7 @@
 ' Stand-in for the AutoCAD .NET API (not the real product), written for this project:
 ' Autodesk.AutoCAD.ApplicationServices - application, documents and their events. Output goes to the
-' console through AcadStandIn.Host; dialogs are real Windows Forms windows shown modally.
+' console through AcadStandIn.Host; dialogs are real Windows Forms windows, driven by the input lines
+' (AcadStandIn.DialogDriver).
 
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
@@ -189,15 +190,16 @@ Namespace Autodesk.AutoCAD.ApplicationServices
             End Get
         End Property
 
-        ''' <summary>Shows the form on the X display; the host waits until it is closed.</summary>
+        ''' <summary>Shows the form on the X display; the console host waits until it is closed (or hidden
+        ''' after an action), the input lines driving it.</summary>
         Public Shared Sub ShowModelessDialog(owner As IntPtr, formToShow As Global.System.Windows.Forms.Form)
-            Host.ShowForm(formToShow)
+            DialogDriver.ShowForm(formToShow, False)
         End Sub
         Public Shared Sub ShowModelessDialog(formToShow As Global.System.Windows.Forms.Form)
-            Host.ShowForm(formToShow)
+            DialogDriver.ShowForm(formToShow, False)
         End Sub
         Public Shared Function ShowModalDialog(formToShow As Global.System.Windows.Forms.Form) As Global.System.Windows.Forms.DialogResult
-            Return Host.ShowForm(formToShow)
+            Return DialogDriver.ShowForm(formToShow, True)
         End Function
 
         ''' <summary>COM-style application object (Interop.AcadApplication).</summary>
@@ -215,7 +217,7 @@ Namespace Autodesk.AutoCAD.ApplicationServices.Core
     Public Class Application
 
         Private Shared ReadOnly s_docs As New DocumentCollection
-        Private Shared ReadOnly s_sysvars As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase) From {{"NOMUTT", CShort(0)}}
+        Private Shared ReadOnly s_sysvars As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase) From {{"NOMUTT", CShort(0)}, {"TILEMODE", CShort(1)}}
 
         Protected Sub New()
         End Sub

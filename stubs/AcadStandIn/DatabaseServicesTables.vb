@@ -153,13 +153,15 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Next
         End Sub
 
-        ''' <summary>Live block references (in any block) that refer to this record.</summary>
+        ''' <summary>Live block references (in any block) that refer to this record, and live plant supports
+        ''' whose symbol it is (the plug-in deletes a support block with its one reference, the support).</summary>
         Public Function GetBlockReferenceIds(directOnly As Boolean, forceValidity As Boolean) As ObjectIdCollection
             Dim ids As New ObjectIdCollection
             If Database Is Nothing Then Return ids
             Dim myId As ObjectId = ObjectId
             For Each o As DBObject In Database.AllObjects
                 If TypeOf o Is BlockReference AndAlso Not o.IsErased AndAlso DirectCast(o, BlockReference).BlockTableRecord = myId Then ids.Add(o.ObjectId)
+                If TypeOf o Is Autodesk.ProcessPower.PnP3dObjects.Support AndAlso Not o.IsErased AndAlso DirectCast(o, Autodesk.ProcessPower.PnP3dObjects.Support).SymbolId = myId Then ids.Add(o.ObjectId)
             Next
             Return ids
         End Function

@@ -136,12 +136,6 @@ Namespace AcadStandIn
             Return Autodesk.ProcessPower.DataLinks.PlantLinkData.Describe(obj)
         End Function
 
-        ''' <summary>Shows a form modally on the calling (STA) thread until it is closed.</summary>
-        Public Shared Function ShowForm(form As System.Windows.Forms.Form) As System.Windows.Forms.DialogResult
-            Print("** DIALOG: " & form.Text & " (close the window to continue)")
-            Return form.ShowDialog()
-        End Function
-
     End Class
 
 End Namespace

@@ -14,6 +14,11 @@ Public Module HostSession
         Return dir
     End Function
 
+    ''' <summary>The plug-in's user settings file of a session run by Run (HOME = project).</summary>
+    Public Function SettingsFile(project As String) As String
+        Return Path.Combine(project, ".config", "DRALAVIK", "AutoCAD plugins", "DRALAVIKVelvavex4Plant3D", "VELVAVEX3Dplugin.xml")
+    End Function
+
     ''' <summary>Copies the example Plant project into a fresh folder and returns its path.</summary>
     Public Function NewProject() As String
         Dim target As String = Path.Combine(Path.GetTempPath(), "plantproj_" & Guid.NewGuid().ToString("N"))
@@ -31,11 +36,13 @@ Public Module HostSession
         psi.EnvironmentVariables("HOME") = project
         Using p As Process = Process.Start(psi)
             Dim errText = p.StandardError.ReadToEndAsync()
+            Dim output = p.StandardOutput.ReadToEndAsync()
             p.StandardInput.Write(String.Join(vbLf, lines) & vbLf)
             p.StandardInput.Close()
-            Dim output As String = p.StandardOutput.ReadToEnd()
+            ' A host that hangs (e.g. on a dialog nobody closes) must not hold the test run.
+            If Not p.WaitForExit(180000) Then Process.Start("pkill", "-P " & p.Id).WaitForExit() : p.Kill()
             p.WaitForExit()
-            Return output & errText.Result
+            Return output.Result & errText.Result
         End Using
     End Function
 

@@ -1,9 +1,5 @@
 Public Class LoadTests
 
-    Private Shared Function SettingsFile(project As String) As String
-        Return Path.Combine(project, ".config", "DRALAVIK", "AutoCAD plugins", "DRALAVIKVelvavex4Plant3D", "VELVAVEX3Dplugin.xml")
-    End Function
-
     <Fact>
     Public Sub LoadCreatesSettingsAndQuitSavesThem()
         Dim project = NewProject()
