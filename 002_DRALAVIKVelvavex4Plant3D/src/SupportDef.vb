@@ -229,7 +229,8 @@ Public Class SupportDef
             Dim r As Double = PipeDiameter * mm / 2
 
             ' Limits in mm of the project: a connection lies at least 200 above (100 below) the pipe
-            ' surface and at most 20 m away; a trapeze reaches 50 to 3000 beside the pipe axis.
+            ' surface and at most 20 m from its center; a trapeze end lies from 50 beyond the pipe surface
+            ' to 1000 beside the pipe axis.
             Select Case ConfigNo
                 Case 1
                     Dim TopJig As New LiJig_ConPointTopCenter(ConfigNo, PipeKind, acDoc, ed, acCurDb, acTrans, PipeCenter, SupportOrientation, PipeDiameter, PipeJig.RotationMatrix, r + 200, 20000)
@@ -246,7 +247,7 @@ Public Class SupportDef
                     ConPoint = BottomJig.BottomCenterPoint
                     ConPointNormal = BottomJig.ConPtDir
                 Case 4
-                    Dim ConJig1 As New LiJig_ConPoint1_Conf4(ConfigNo, PipeKind, acDoc, ed, acCurDb, acTrans, PipeCenter, SupportOrientation, PipeDiameter, PipeJig.RotationMatrix, r + 50, 3000, r + 200, 20000)
+                    Dim ConJig1 As New LiJig_ConPoint1_Conf4(ConfigNo, PipeKind, acDoc, ed, acCurDb, acTrans, PipeCenter, SupportOrientation, PipeDiameter, PipeJig.RotationMatrix, r + 50, 1000, r + 200, 20000)
                     If Not ConJig1.StartJig() Then
                         Return 1
                     End If
@@ -260,7 +261,7 @@ Public Class SupportDef
                     ConPoint2 = ConJig2.ConPoint2
                     ConPoint2Normal = ConJig2.ConPtDir
                 Case 5
-                    Dim EdgeJig As New LiJig_TrapezeEdgePoint_Conf5(ConfigNo, PipeKind, acDoc, ed, acCurDb, acTrans, PipeCenter, SupportOrientation, PipeDiameter, PipeJig.RotationMatrix, r + 50, 3000, r + 200, 20000)
+                    Dim EdgeJig As New LiJig_TrapezeEdgePoint_Conf5(ConfigNo, PipeKind, acDoc, ed, acCurDb, acTrans, PipeCenter, SupportOrientation, PipeDiameter, PipeJig.RotationMatrix, r + 50, 1000, r + 200, 20000)
                     If Not EdgeJig.StartJig() Then
                         Return 1
                     End If

@@ -1,8 +1,9 @@
 ' Stand-in for the external VELVAVEX program (not the real one), written for this project: the COM server
-' "velvavex2010.Application" that the plug-in starts with CreateObject (the VB runtime finds this class by
-' its ProgId once the host has loaded this assembly, see start.sh). It holds only the members the plug-in
-' calls. The VELVAVEX project directory keeps one plain file per support, <hanger mark>.l3d: the support as
-' designed, in the L3D format the plug-in imports (key lines, then the part list; lengths in mm).
+' "velvavex2010.Application" that the plug-in starts with CreateObject (Mono's VB runtime finds this class by
+' its ProgId among the assemblies beside the host program, where the build copies it: Velvavex.vbproj). It
+' holds only the members the plug-in calls. The VELVAVEX project directory keeps one plain file per support,
+' <hanger mark>.l3d: the support as designed, in the L3D format the plug-in imports (key lines, then the part
+' list; lengths in mm).
 '
 ' Return codes: 0 done, 1 the support doesn't exist in the project, -1 the project directory doesn't exist,
 ' -2 the project directory is not specified, -99 the support file could not be deleted.
