@@ -401,38 +401,7 @@ Partial Public Class VELVAVEX
             ' DRALAVIK category or key is missing.
             retval = SupportOle.DeleteSupport(sHangerMarkNo, "", ProjectDirectory)
 
-            ' 0 is success and 1 is a warning. Negative codes are errors, and any code not
-            ' listed is printed with its number.
-            Select Case retval
-                Case 0
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.SupportDeletedInVELVAVEX)
-                Case 1
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.WarningSupportDoesnTExistInTheVELVAVEXProject)
-                Case -1
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorVELVAVEXProjectDirectoryDoesnTExist)
-                Case -2
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorVELVAVEXProjectDirectoryNotSpecified)
-                Case -3
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorVELVAVEXDrawingNumberNotSpecified)
-                Case -4
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorVELVAVEXDrawingNumberHasWrongFormat)
-
-                Case -94
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorFileKonstz8DbDoesnTExistInVELVAVEXProjec)
-                Case -95
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorFileKonstr8DbDoesnTExistInVELVAVEXProjec)
-                Case -96
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorFileKonbtl8DbDoesnTExistInVELVAVEXProjec)
-                Case -97
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorFileKonetr8DbDoesnTExistInVELVAVEXProjec)
-                Case -98
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorCheckIfSupportExistFailed)
-                Case -99
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorDuringDeletionOfSupportInVELVAVEX)
-
-                Case Else
-                    ed.WriteMessage(ControlChars.CrLf & String.Format(My.Resources.UnknownErrorX0Occured, retval.ToString))
-            End Select
+            ReportVelvavexCode(ed, retval)
         Catch ex As System.Exception
             ShowExceptionMessage(ex)
         Finally
@@ -497,37 +466,51 @@ Partial Public Class VELVAVEX
                         DeleteBlock(BlockName)
                     End If
                     L3DfileFuncs.ProcessL3D2020(sL3Dfile, True, "VELVAVEX_OLE")
-                Case 1
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.WarningSupportDoesnTExistInTheVELVAVEXProject)
-                Case -1
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorVELVAVEXProjectDirectoryDoesnTExist)
-                Case -2
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorVELVAVEXProjectDirectoryNotSpecified)
-                Case -3
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorVELVAVEXDrawingNumberNotSpecified)
-                Case -4
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorVELVAVEXDrawingNumberHasWrongFormat)
-
-                Case -94
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorFileKonstz8DbDoesnTExistInVELVAVEXProjec)
-                Case -95
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorFileKonstr8DbDoesnTExistInVELVAVEXProjec)
-                Case -96
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorFileKonbtl8DbDoesnTExistInVELVAVEXProjec)
-                Case -97
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorFileKonetr8DbDoesnTExistInVELVAVEXProjec)
-                Case -98
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorCheckIfSupportExistFailed)
-                Case -99
-                    ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorDuringDeletionOfSupportInVELVAVEX)
-
                 Case Else
-                    ed.WriteMessage(ControlChars.CrLf & String.Format(My.Resources.UnknownErrorX0Occured, retval.ToString))
+                    ReportVelvavexCode(ed, retval)
             End Select
         Catch ex As System.Exception
             ShowExceptionMessage(ex)
         Finally
             MyReleaseComObject(SupportOle)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Writes the message for a code that VELVAVEX returned.
+    ''' </summary>
+    Private Shared Sub ReportVelvavexCode(ByVal ed As Editor, ByVal retval As Integer)
+        ' 0 is success and 1 is a warning. Negative codes are errors, and any code not
+        ' listed is printed with its number.
+        Select Case retval
+            Case 0
+                ed.WriteMessage(ControlChars.CrLf & My.Resources.SupportDeletedInVELVAVEX)
+            Case 1
+                ed.WriteMessage(ControlChars.CrLf & My.Resources.WarningSupportDoesnTExistInTheVELVAVEXProject)
+            Case -1
+                ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorVELVAVEXProjectDirectoryDoesnTExist)
+            Case -2
+                ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorVELVAVEXProjectDirectoryNotSpecified)
+            Case -3
+                ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorVELVAVEXDrawingNumberNotSpecified)
+            Case -4
+                ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorVELVAVEXDrawingNumberHasWrongFormat)
+
+            Case -94
+                ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorFileKonstz8DbDoesnTExistInVELVAVEXProjec)
+            Case -95
+                ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorFileKonstr8DbDoesnTExistInVELVAVEXProjec)
+            Case -96
+                ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorFileKonbtl8DbDoesnTExistInVELVAVEXProjec)
+            Case -97
+                ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorFileKonetr8DbDoesnTExistInVELVAVEXProjec)
+            Case -98
+                ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorCheckIfSupportExistFailed)
+            Case -99
+                ed.WriteMessage(ControlChars.CrLf & My.Resources.ErrorDuringDeletionOfSupportInVELVAVEX)
+
+            Case Else
+                ed.WriteMessage(ControlChars.CrLf & String.Format(My.Resources.UnknownErrorX0Occured, retval.ToString))
+        End Select
     End Sub
 End Class
