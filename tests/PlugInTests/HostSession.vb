@@ -23,6 +23,8 @@ Public Module HostSession
     Public Function NewProject() As String
         Dim target As String = Path.Combine(Path.GetTempPath(), "plantproj_" & Guid.NewGuid().ToString("N"))
         My.Computer.FileSystem.CopyDirectory(Path.Combine(RepoRoot, "example", "Project"), target)
+        ' Supports that a run of the example left in its VELVAVEX project are not part of it.
+        For Each designed In Directory.GetFiles(Path.Combine(target, "VelvavexProject"), "*.l3d") : File.Delete(designed) : Next
         Return target
     End Function
 
