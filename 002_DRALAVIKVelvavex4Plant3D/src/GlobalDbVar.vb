@@ -275,11 +275,11 @@ Partial Module GlobalDbVar
             MyBase.New(ErrMsg)
         End Sub
         ''' <summary>
-        ''' Message always returns this fixed text, not the ErrMsg passed to New.
+        ''' Message returns the ErrMsg passed to New.
         ''' </summary>
         Public Overrides ReadOnly Property Message() As String
             Get
-                Return "EPart3DdataDB"
+                Return MyBase.Message
             End Get
         End Property
 
