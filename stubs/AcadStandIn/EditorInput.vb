@@ -90,19 +90,6 @@ Namespace Autodesk.AutoCAD.EditorInput
         Public Sub New(message As String)
             MyBase.New(message)
         End Sub
-        Public Property AllowSpaces As Boolean
-        Public Property DefaultValue As String
-        Public Property UseDefaultValue As Boolean
-    End Class
-
-    Public Class PromptPointOptions
-        Inherits PromptOptions
-        Public Sub New(message As String)
-            MyBase.New(message)
-        End Sub
-        Public Property AllowNone As Boolean
-        Public Property BasePoint As Point3d
-        Public Property UseBasePoint As Boolean
     End Class
 
     Public Class PromptEntityOptions
@@ -119,14 +106,6 @@ Namespace Autodesk.AutoCAD.EditorInput
         Public Sub AddAllowedClass(type As Type, exactMatch As Boolean)
             Allowed.Add(New KeyValuePair(Of Type, Boolean)(type, exactMatch))
         End Sub
-    End Class
-
-    Public Class PromptKeywordOptions
-        Inherits PromptOptions
-        Public Sub New(message As String)
-            MyBase.New(message)
-        End Sub
-        Public Property AllowNone As Boolean
     End Class
 
     Public Class JigPromptPointOptions
@@ -172,24 +151,6 @@ Namespace Autodesk.AutoCAD.EditorInput
         End Sub
         Public ReadOnly Property ObjectId As ObjectId
         Public ReadOnly Property PickedPoint As Point3d
-    End Class
-
-    Public Class PromptIntegerResult
-        Inherits PromptResult
-        Friend Sub New(status As PromptStatus, stringResult As String, value As Integer)
-            MyBase.New(status, stringResult)
-            Me.Value = value
-        End Sub
-        Public ReadOnly Property Value As Integer
-    End Class
-
-    Public Class PromptDoubleResult
-        Inherits PromptResult
-        Friend Sub New(status As PromptStatus, stringResult As String, value As Double)
-            MyBase.New(status, stringResult)
-            Me.Value = value
-        End Sub
-        Public ReadOnly Property Value As Double
     End Class
 
     ''' <summary>State of the point input seen by PointMonitor handlers.</summary>
@@ -288,7 +249,7 @@ Namespace Autodesk.AutoCAD.EditorInput
         End Sub
 
         Public Function AcquirePoint(options As JigPromptPointOptions) As PromptPointResult
-            LastResult = m_ed.ReadPoint(options, False)
+            LastResult = m_ed.ReadPoint(options)
             Return LastResult
         End Function
     End Class
@@ -345,79 +306,26 @@ Namespace Autodesk.AutoCAD.EditorInput
         Public Function GetString(prompt As String) As PromptResult
             Return GetString(New PromptStringOptions(prompt))
         End Function
-        ''' <summary>Enter gives the default value (OK) or status None.</summary>
+        ''' <summary>Enter gives status None.</summary>
         Public Function GetString(options As PromptStringOptions) As PromptResult
             Dim line As String = Ask(options.PromptText())
             If line Is Nothing Then Return New PromptResult(PromptStatus.Cancel, "")
-            If Not options.AllowSpaces Then
-                ' a space ends the input: the rest answers the next prompts
-                Dim words As String() = line.Split(New Char() {" "c, ChrW(9)}, StringSplitOptions.RemoveEmptyEntries)
-                line = If(words.Length = 0, "", words(0))
-                If words.Length > 1 Then Host.SetPendingInput(words.Skip(1))
-            End If
-            If line = "" Then
-                If options.UseDefaultValue Then Return New PromptResult(PromptStatus.OK, options.DefaultValue)
-                Return New PromptResult(PromptStatus.None, "")
-            End If
+            ' a space ends the input: the rest answers the next prompts
+            Dim words As String() = line.Split(New Char() {" "c, ChrW(9)}, StringSplitOptions.RemoveEmptyEntries)
+            line = If(words.Length = 0, "", words(0))
+            If words.Length > 1 Then Host.SetPendingInput(words.Skip(1))
+            If line = "" Then Return New PromptResult(PromptStatus.None, "")
             Dim kw As String = options.Keywords.Match(line)
             If kw IsNot Nothing Then Return New PromptResult(PromptStatus.Keyword, kw)
             Return New PromptResult(PromptStatus.OK, line)
         End Function
 
-        Public Function GetKeywords(prompt As String, ParamArray globalKeywords As String()) As PromptResult
-            Dim o As New PromptKeywordOptions(prompt)
-            For Each k As String In globalKeywords
-                o.Keywords.Add(k)
-            Next
-            Return GetKeywords(o)
-        End Function
-        Public Function GetKeywords(options As PromptKeywordOptions) As PromptResult
-            Do
-                Dim line As String = Ask(options.PromptText())
-                If line Is Nothing Then Return New PromptResult(PromptStatus.Cancel, "")
-                If line.Trim() = "" AndAlso options.AllowNone Then Return New PromptResult(PromptStatus.None, "")
-                Dim kw As String = options.Keywords.Match(line)
-                If kw IsNot Nothing Then Return New PromptResult(PromptStatus.OK, kw)
-                Host.Print("Invalid option keyword.")
-            Loop
-        End Function
-
-        Public Function GetInteger(prompt As String) As PromptIntegerResult
-            Do
-                Dim line As String = Ask(prompt)
-                If line Is Nothing Then Return New PromptIntegerResult(PromptStatus.Cancel, "", 0)
-                If line.Trim() = "" Then Return New PromptIntegerResult(PromptStatus.None, "", 0)
-                Dim v As Integer
-                If Integer.TryParse(line.Trim(), NumberStyles.Integer, CultureInfo.InvariantCulture, v) Then Return New PromptIntegerResult(PromptStatus.OK, "", v)
-                Host.Print("Requires an integer value.")
-            Loop
-        End Function
-
-        Public Function GetDouble(prompt As String) As PromptDoubleResult
-            Do
-                Dim line As String = Ask(prompt)
-                If line Is Nothing Then Return New PromptDoubleResult(PromptStatus.Cancel, "", 0)
-                If line.Trim() = "" Then Return New PromptDoubleResult(PromptStatus.None, "", 0)
-                Dim v As Double
-                If Double.TryParse(line.Trim(), NumberStyles.Float, CultureInfo.InvariantCulture, v) Then Return New PromptDoubleResult(PromptStatus.OK, "", v)
-                Host.Print("Requires a numeric value.")
-            Loop
-        End Function
-
-        Public Function GetPoint(prompt As String) As PromptPointResult
-            Return GetPoint(New PromptPointOptions(prompt))
-        End Function
-        Public Function GetPoint(options As PromptPointOptions) As PromptPointResult
-            Return ReadPoint(options, True)
-        End Function
-
-        ''' <summary>Reads "x,y[,z]" or a keyword; raises PointMonitor for a point. Enter: None (plain prompt) or Cancel (jig).</summary>
-        Friend Function ReadPoint(options As PromptOptions, plainPrompt As Boolean) As PromptPointResult
+        ''' <summary>Reads "x,y[,z]" or a keyword; raises PointMonitor for a point. Enter: Cancel.</summary>
+        Friend Function ReadPoint(options As PromptOptions) As PromptPointResult
             Do
                 Dim line As String = Ask(options.PromptText())
                 If line Is Nothing Then Return New PromptPointResult(PromptStatus.Cancel, "", Point3d.Origin)
                 If line.Trim() = "" Then
-                    If plainPrompt Then Return New PromptPointResult(PromptStatus.None, "", Point3d.Origin)
                     Host.Cancelled = True
                     Return New PromptPointResult(PromptStatus.Cancel, "", Point3d.Origin)
                 End If
