@@ -131,6 +131,7 @@ Friend Class AdminCheck
                 Dim hElvTypeResult As IntPtr = Marshal.AllocHGlobal(INT_SIZE)
                 OpenProcessToken(GetCurrentProcess(), TOKEN_QUERY, hToken)
                 GetTokenInformation(hToken, TOKEN_INFO_CLASS.TokenElevationType, hElvTypeResult, INT_SIZE, ReturnLengt)
+                CloseHandle(hToken)
                 ElvType = CType(Marshal.ReadInt32(hElvTypeResult), TOKEN_ELEVATION_TYPE)
                 Marshal.FreeHGlobal(hElvTypeResult)
                 RetVal = (ElvType = TOKEN_ELEVATION_TYPE.TokenElevationTypeLimited OrElse ElvType = TOKEN_ELEVATION_TYPE.TokenElevationTypeFull)
@@ -193,7 +194,9 @@ Friend Class AdminCheck
 
             ' BufferLength comes from the marshalled size of TOKEN_PRIVILEGES, 16 bytes, not from
             ' the managed array length.
-            If AdjustTokenPrivileges(htok, False, tp, Marshal.SizeOf(tokPrev), tokPrev, Nothing) = False Then
+            ' It also succeeds when the privilege is not held; its last error is then 1300
+            ' (ERROR_NOT_ALL_ASSIGNED).
+            If AdjustTokenPrivileges(htok, False, tp, Marshal.SizeOf(tokPrev), tokPrev, Nothing) = False OrElse Marshal.GetLastWin32Error() = 1300 Then
                 ReturnedErrorCode = Marshal.GetLastWin32Error()
                 Throw New Win32Exception(ReturnedErrorCode, "AdjustTokenPrivileges failed with error " + ReturnedErrorCode.ToString() + ".")
             End If

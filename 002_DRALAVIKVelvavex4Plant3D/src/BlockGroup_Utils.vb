@@ -65,6 +65,8 @@ Module BlockGroup_Utils
             GlobalFunctions.ShowExceptionMessage(ex)
             CurEntity.Dispose()
             Return
+        Finally
+            tr.Dispose()
         End Try
     End Sub
 
@@ -269,12 +271,12 @@ Module BlockGroup_Utils
                                 typeList = PartListData(PartListData.GetLowerBound(0)).typ
 
                                 ' Every type is joined into typeList with "; ". SKey starts as
-                                ' SUPP, a later type starting with "49" turns it into CLMP, and
-                                ' one starting with 1 or 2 turns it into SPRG even after CLMP. For
+                                ' SUPP, a type starting with "49" turns it into CLMP, and one
+                                ' starting with 1 or 2 turns it into SPRG even after CLMP. For
                                 ' types 4901, 4902 and 2100 this gives "4901; 4902; 2100" and
                                 ' SPRG.
-                                For i = PartListData.GetLowerBound(0) + 1 To PartListData.GetUpperBound(0)
-                                    typeList = typeList & "; " & PartListData(i).typ
+                                For i = PartListData.GetLowerBound(0) To PartListData.GetUpperBound(0)
+                                    If i > PartListData.GetLowerBound(0) Then typeList = typeList & "; " & PartListData(i).typ
                                     'save the max PipeOD for component
                                     If (PartListData(i).pipe > maxPipeOD) Then maxPipeOD = PartListData(i).pipe
                                     'SKey for ISODef
@@ -532,8 +534,8 @@ Module BlockGroup_Utils
                         End Using
                     Else
                         Id = Nothing
-                        For Each ObjId As ObjectId In myblktbl
-                            Dim blkTableRecord As BlockTableRecord = tr.GetObject(ObjId, OpenMode.ForRead)
+                        For Each ObjId As ObjectId In myblktbl.IncludingErased
+                            Dim blkTableRecord As BlockTableRecord = tr.GetObject(ObjId, OpenMode.ForRead, True)
                             If blkTableRecord.Name = TypeName Then
                                 If Id = Nothing Then
                                     Id = ObjId

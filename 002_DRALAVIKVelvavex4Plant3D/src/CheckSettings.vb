@@ -25,7 +25,7 @@ Public Class CheckSettings
         Dim mydoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         If mydoc <> Nothing Then
 
-            Using mydb As Autodesk.AutoCAD.DatabaseServices.Database = mydoc.Database
+            Dim mydb As Autodesk.AutoCAD.DatabaseServices.Database = mydoc.Database
                 Using AcTrans As Autodesk.AutoCAD.DatabaseServices.Transaction = mydb.TransactionManager.StartTransaction
 
                     Dim acLyrTbl As Autodesk.AutoCAD.DatabaseServices.LayerTable = AcTrans.GetObject(mydb.LayerTableId, OpenMode.ForRead)
@@ -42,7 +42,6 @@ Public Class CheckSettings
                     Next
 
                 End Using
-            End Using
 
 
             ' OnlyInfo picks the output. True writes to the command line. False shows an alert and

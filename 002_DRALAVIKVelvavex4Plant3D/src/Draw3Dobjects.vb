@@ -63,10 +63,11 @@ Module Draw3Dobjects
       Dim plaColl As New DBObjectCollection
       plaColl.Add(polyline)
 
+      Dim noCollection As DBObjectCollection = Nothing
       Try
          ' Create our Region from the provided DBObjectCollection
          ' (which contains our closed Polyline3d)
-         Dim noCollection As DBObjectCollection = Region.CreateFromCurves(plaColl)
+         noCollection = Region.CreateFromCurves(plaColl)
          Dim reg As Region = noCollection(0)
          ' Same sign rule as in PlaSurProjFromFaceDef.
          If reg.Normal.X < 0 Or reg.Normal.Y < 0 Or reg.Normal.Z < 0 Then dicke = -dicke
@@ -74,8 +75,14 @@ Module Draw3Dobjects
          solergebnis.Extrude(reg, dicke, 0)
          reg.Dispose()
       Catch ex As Exception
+         If solergebnis IsNot Nothing Then solergebnis.Dispose()
          Throw ex
       Finally
+         If noCollection IsNot Nothing Then
+            For Each r As DBObject In noCollection
+               r.Dispose()
+            Next
+         End If
          For Each p As Entity In plaColl
             p.Dispose()
          Next
@@ -106,10 +113,11 @@ Module Draw3Dobjects
       Dim plaColl As New DBObjectCollection
       plaColl.Add(polyline)
 
+      Dim noCollection As DBObjectCollection = Nothing
       Try
          ' Create our Region from the provided DBObjectCollection
          ' (which contains our closed Polyline3d)
-         Dim noCollection As DBObjectCollection = Region.CreateFromCurves(plaColl)
+         noCollection = Region.CreateFromCurves(plaColl)
          Dim reg As Region = noCollection(0)
          Dim pnt As New Point3d(AxisPoint.x, AxisPoint.y, AxisPoint.z)
          Dim vct As New Vector3d(Axisdir.x, Axisdir.y, Axisdir.z)
@@ -117,6 +125,11 @@ Module Draw3Dobjects
          solergebnis.Revolve(reg, pnt, vct, angle)
          reg.Dispose()
       Finally
+         If noCollection IsNot Nothing Then
+            For Each r As DBObject In noCollection
+               r.Dispose()
+            Next
+         End If
          For Each p As Entity In plaColl
             p.Dispose()
          Next
@@ -146,7 +159,7 @@ Module Draw3Dobjects
       intDZ = EndPoint.z - StartPoint.z
 
       rohrlen = CalcFuncs3D.XYZDistance(StartPoint, EndPoint)
-      If Abs(rohrlen) < 0.001 Then Return Nothing
+      If Abs(rohrlen) < 0.001 Then zuTrans.Dispose() : Return Nothing
 
       ' CreateFrustum centres the solid on the origin along Z, so it is first lifted by half its
       ' length to put its base at the origin. For example, length 50 spans z -25..25 and then

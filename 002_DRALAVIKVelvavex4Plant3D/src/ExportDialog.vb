@@ -180,6 +180,7 @@ Public Class ExportDialog
 
         Exit Sub
 Err_cbType_SelectedIndexChanged:
+        DimChanging = EqualDimChanging
         MsgBox(My.Resources.Error_during_filling_the_combobox_for_part_numbers, vbCritical)
 
     End Sub
@@ -188,7 +189,7 @@ Err_cbType_SelectedIndexChanged:
     ''' Releases the type table and closes the database opened in InsPartManDialog_Load.
     ''' </summary>
     Private Sub ExportDialog_Disposed(sender As Object, e As System.EventArgs) Handles Me.Disposed
-        objDataTable.Dispose()
+        If objDataTable IsNot Nothing Then objDataTable.Dispose()
         Call DimDataDb.DBclose()
     End Sub
 
@@ -767,7 +768,13 @@ Err_cbType_SelectedIndexChanged:
         ' Da L das Rohr am Boden umschliessen muss
         If cbType.Text = "TYPE27.9.." Then LiEMass = LiBreiteEing
 
-        Dim rv1 As Autodesk.AutoCAD.DatabaseServices.Solid3d = LiPart.CreateLipart(inm)
+        Dim rv1 As Autodesk.AutoCAD.DatabaseServices.Solid3d
+        Try
+            rv1 = LiPart.CreateLipart(inm)
+        Catch
+            If fout Then Me.Show()
+            Throw
+        End Try
 
         ' Outside the batch export the user drags a copy to the insertion point; the picked point
         ' (drawing units) becomes the position in millimetres. Cancelling inserts nothing.
@@ -1043,10 +1050,10 @@ Err_cbType_SelectedIndexChanged:
                                                         Dim acadApp As Autodesk.AutoCAD.Interop.AcadApplication
                                                         acadApp = Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication
                                                         Dim strCmd As String
-                                                        ' Switches the active document to the south-west
+                                                        ' Switches the new document to the south-west
                                                         ' isometric view before saving.
                                                         strCmd = "_-view _swiso "
-                                                        acadApp.ActiveDocument.SendCommand(strCmd)
+                                                        acAcadDoc.SendCommand(strCmd)
                                                     Catch ex As Exception
                                                         LogAndPrint(ex)
                                                         LogAndPrint(">>>>>>>>>>>>> Change view error : " & cbArtNo.Text & vbCr & Err.Number & " : " & Err.Description & " <<<<<<<<<<<<<<<<<<<<<<<<<")

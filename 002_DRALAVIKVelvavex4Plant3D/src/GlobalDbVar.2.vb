@@ -118,7 +118,7 @@ Partial Module GlobalDbVar
                     strTypeOrderCondition = "GROUP BY TypNr"
 
                     If HasEdim Then
-                        strTypeOrderCondition = strTypeOrderCondition & ", E"
+                        strTypeOrderCondition = strTypeOrderCondition & If(strKeyType.Contains("Emin"), ", Emin, Emax", ", E")
                     End If
                 End If
 
@@ -128,12 +128,12 @@ Partial Module GlobalDbVar
                 idx = 0
                 Dim strUnionCmd As String = ""
                 ' The first empty entry ends the list, so entries left from the split are never
-                ' used.
+                ' used. Each table's select gets the filter and the grouping.
                 Do While strTabNames(idx) <> ""
                     If strUnionCmd <> "" Then
                         strUnionCmd = strUnionCmd & " union "
                     End If
-                    strUnionCmd = strUnionCmd & BusyStrSQL & " from " & strTabNames(idx)
+                    strUnionCmd = strUnionCmd & BusyStrSQL & " from " & strTabNames(idx) & " " & strWhereCondition & " " & strTypeOrderCondition
                     idx = idx + 1
                 Loop
 
@@ -144,7 +144,7 @@ Partial Module GlobalDbVar
                     strSelStat = "order by 1"
                 End If
 
-                strUnionCmd = strUnionCmd & " " & strWhereCondition & " " & strTypeOrderCondition & " " & strSelStat
+                strUnionCmd = strUnionCmd & " " & strSelStat
 
                 BadData = False
 

@@ -296,7 +296,7 @@ Partial Module GlobalDbVar
                 ' The query already limits rows to L at or above the required length. The loop
                 ' below still picks the smallest of them.
                 Dim strSql As String = strSqlSelect(strArtNo) & _
-                                       " and ( (L*1) >= " & CurrentLdim & ")"
+                                       " and ( (L*1) >= " & CurrentLdim.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
 
                 Using ldcm As DbCommand = _
                     CreateDbCommandObject(strSql)

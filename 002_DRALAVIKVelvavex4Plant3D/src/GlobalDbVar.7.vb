@@ -99,18 +99,17 @@ Partial Module GlobalDbVar
                                           ByVal currentOD As Double) As TypeStructs.TYPE57_11
 
             ' Arg "currentOD": supports db records per article having multiple rows only distinguishing between each other by the OD field in their range
-            Dim tmpSql As String = strSqlSelect(strArtNo) + " and OD >= " + Replace(currentOD, ",", ".")
+            Dim tmpSql As String = strSqlSelect(strArtNo) + " and OD >= " + Replace(currentOD, ",", ".") + " order by OD"
             ' The tmpSql above adds to the text from strSqlSelect, so that text must end in a
             ' condition that " and OD >= ..." can extend. currentOD becomes text through the
             ' current culture, and Replace turns a decimal comma into the point SQL expects: 114,3
-            ' becomes 114.3.
+            ' becomes 114.3. The rows come smallest OD first.
             Using sqlCmd As DbCommand = CreateDbCommandObject(tmpSql)
                 Using rdr As DbDataReader = CreateDbDataReader(sqlCmd)
 
-                    ' Only the first row the reader yields is used. If several rows of the article
-                    ' have OD >= currentOD, the row order of the query decides which one is
-                    ' returned. A currentOD above every stored OD leaves no row and ends in the
-                    ' not-found exception.
+                    ' Only the first row the reader yields is used: of several rows of the article
+                    ' with OD >= currentOD, the one with the smallest OD. A currentOD above every
+                    ' stored OD leaves no row and ends in the not-found exception.
                     If rdr.Read Then
                         Dim type57_11 As New TypeStructs.TYPE57_11
                         type57_11.TypNr = CStr(rdr.Item("TypNr"))
@@ -145,7 +144,7 @@ Partial Module GlobalDbVar
                                           ByVal currentOD As Double) As TypeStructs.TYPE57_12
 
             ' Arg "currentOD": supports db records per article having multiple rows only distinguishing between each other by the OD field in their range
-            Dim tmpSql As String = strSqlSelect(strArtNo) + " and OD >= " + Replace(currentOD, ",", ".")
+            Dim tmpSql As String = strSqlSelect(strArtNo) + " and OD >= " + Replace(currentOD, ",", ".") + " order by OD"
 
             ' Same OD filter as in LiDB_GetType57_11. strSqlSelect must end in a condition that "
             ' and OD >= ..." can extend, and Replace turns the culture's decimal comma into a
@@ -154,7 +153,7 @@ Partial Module GlobalDbVar
                 Using rdr As DbDataReader = CreateDbDataReader(sqlCmd)
 
                     ' Only the first matching row is used. With several rows at or above
-                    ' currentOD, the query's row order decides the result, and with none the
+                    ' currentOD, the one with the smallest OD is taken, and with none the
                     ' not-found exception is raised.
                     If rdr.Read Then
                         Dim type57_12 As New TypeStructs.TYPE57_12

@@ -50,6 +50,8 @@ Partial Module GlobalDbVar
                 iRet = 0 ' OK, da alle 4 Schritte durchlaufen
             Catch ex As Exception
                 LogAndPrint(ex)
+                ' The query or the read failed on an open connection.
+                If iRet = -2 Or iRet = -3 Then DBclose()
             End Try
             Return iRet
         End Function

@@ -296,8 +296,9 @@ Partial Module L3DfileFuncs
             PartlistColumns.InitPositions()
             For i As Integer = 0 To Names.Length - 1
                 ' Each name is searched for on its own with a case-sensitive InStr, so columns may
-                ' stand in any order. The stored position is 1-based.
-                iColStartOffset(i) = InStr(currentLine, Names(i), CompareMethod.Binary)
+                ' stand in any order. Only a whole word between spaces counts, so "Typ" is not
+                ' found inside "Type". The stored position is 1-based.
+                iColStartOffset(i) = InStr(" " & currentLine & " ", " " & Names(i) & " ", CompareMethod.Binary)
                 ' Any missing name rejects the line, but offsets already written for earlier names
                 ' stay changed.
                 If iColStartOffset(i) < 1 Then

@@ -101,6 +101,7 @@ Public Class LiJig_ConPointBottomCenter
                 End If
                 Return SamplerStatus.OK
             ElseIf PPRES.Status = PromptStatus.OK Then
+                lastpt = PPRES.Value
                 If (lastpt - last_pt).Length < 0.001 Then
                     Return SamplerStatus.NoChange
                 End If
@@ -123,7 +124,7 @@ Public Class LiJig_ConPointBottomCenter
     Protected Sub MyPointMonitorEventHandler(ByVal sender As Object, ByVal e As PointMonitorEventArgs)
         ' Without a computed point there is nothing to measure.
         If Not e.Context.PointComputed Then Exit Sub
-        lastpt = e.Context.ComputedPoint
+        Dim monitoredPt As Point3d = e.Context.ComputedPoint
         Try
             Dim RotMat4Pnt As Matrix3d
             Dim NewYv As Vector3d
@@ -134,7 +135,7 @@ Public Class LiJig_ConPointBottomCenter
             ' 1200 and a cursor at Z 3450 give 2250.
             RotMat4Pnt = Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, NewYv, Vector3d.ZAxis _
                                                         , Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis)
-            Dim recordPoint As Point3d = lastpt.TransformBy(RotMat4Pnt)
+            Dim recordPoint As Point3d = monitoredPt.TransformBy(RotMat4Pnt)
             Dim AnzeigeHöhe As Double = recordPoint.Z
 
             Dim formatstring As String = "F0"

@@ -105,6 +105,7 @@ Public Class LiJig_ConPointTopCenter
                 End If
                 Return SamplerStatus.OK
             ElseIf PPRES.Status = PromptStatus.OK Then
+                lastpt = PPRES.Value
                 ' does position differ from previous?
                 If (lastpt - last_pt).Length < 0.001 Then
                     Return SamplerStatus.NoChange
@@ -145,7 +146,7 @@ Public Class LiJig_ConPointTopCenter
         ' Aktuelle Anzeige für die Höhe des Anschlusspunktes "auftunen" und anzeigen
         ' Die Information wird als Tooltip angezeigt
         '------------------------------------------------------------
-        lastpt = e.Context.ComputedPoint
+        Dim monitoredPt As Point3d = e.Context.ComputedPoint
         Try
             ' den Punkt in zum Rohrpunkt bezogener Lage anzeigen
             '------------------------------------------------------------
@@ -159,7 +160,7 @@ Public Class LiJig_ConPointTopCenter
             ' orientation and Z kept world up, so Z is the height above the pipe center. Example:
             ' a center at Z 3000 and a cursor at Z 3450 give 450.
             rmat = Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, Y_Dir, Vector3d.ZAxis, Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis)
-            pt = lastpt.TransformBy(rmat)
+            pt = monitoredPt.TransformBy(rmat)
             dh = pt.Z
             Dim format As String = "F0"
             ' A factor of 1 means millimetre units, shown as whole numbers; other units get three

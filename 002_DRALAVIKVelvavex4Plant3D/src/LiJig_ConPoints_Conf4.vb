@@ -354,8 +354,8 @@ Public Class LiJig_ConPoint1_Conf4
             Exit Sub
         End If
 
-        ' lastpt is shared with Sampler, which reads the last monitored position from it.
-        lastpt = e.Context.ComputedPoint
+        ' Only shown here; Sampler keeps the last sampled point in lastpt.
+        Dim monitoredPt As Point3d = e.Context.ComputedPoint
         Try
             ' The local frame has its origin at the pipe center, X along m_SupportOri, Y = Z x
             ' m_SupportOri sideways, and Z as world Z. The three axes are only orthogonal when
@@ -365,7 +365,7 @@ Public Class LiJig_ConPoint1_Conf4
             ' build matrix of real coordinate system
             Dim _matOCS2UCS As Matrix3d = Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, X_Direction, Vector3d.ZAxis,
                                                                          Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis)
-            Dim lastptLocal As Point3d = lastpt.TransformBy(_matOCS2UCS)
+            Dim lastptLocal As Point3d = monitoredPt.TransformBy(_matOCS2UCS)
 
             ' Height is the cursor's Z offset above the pipe center, so points below the pipe
             ' show negative values.
@@ -418,6 +418,7 @@ Public Class LiJig_ConPoint1_Conf4
                 ' the new direction while the point stays unchanged.
                 Return SamplerStatus.OK
             ElseIf PPRES.Status = PromptStatus.OK Then
+                lastpt = PPRES.Value
                 ' does position differ from previous?
                 If (lastpt - last_pt).Length < 0.001 Then
                     Return SamplerStatus.NoChange
@@ -463,8 +464,9 @@ Public Class LiJig_ConPoint1_Conf4
                     m_SupportEdim = PtLocal1.Z
                 End If
                 ' Dropping local X puts the point in the plane through the pipe center that is
-                ' perpendicular to the support orientation.
-                PtLocal1 = New Point3d(0, PtLocal1.Y, PtLocal1.Z)
+                ' perpendicular to the support orientation; it is built from the width and
+                ' height kept above, so an offset out of range does not reach it.
+                PtLocal1 = New Point3d(0, m_width / 2, m_SupportEdim)
 
                 '--------------------------
                 'set m_ConPt as LOCAL value
@@ -646,14 +648,14 @@ Public Class LiJig_ConPoint2_Conf4
             Exit Sub
         End If
 
-        lastpt = e.Context.ComputedPoint
+        Dim monitoredPt As Point3d = e.Context.ComputedPoint
 
         Try
             Dim X_Direction As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
             ' build matrix of real coordinate system
             Dim _matOCS2UCS As Matrix3d = Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, X_Direction, Vector3d.ZAxis,
                                                                          Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis)
-            Dim lastptLocal As Point3d = lastpt.TransformBy(_matOCS2UCS)
+            Dim lastptLocal As Point3d = monitoredPt.TransformBy(_matOCS2UCS)
 
             Dim EDIM1 As Double = m_SupportEdim
             ' Height 2 is live from the cursor, while Height 1 and the width are shown
@@ -692,8 +694,7 @@ Public Class LiJig_ConPoint2_Conf4
             SamplerCallCounter += 1
             ' get new position
             LogAndPrint("LiJig_ConPoint.Sampler: call counter = " + SamplerCallCounter.ToString + vbCrLf)
-            ' The position tested below is lastpt, which the point monitor sets. PPRES.Value
-            ' is not read.
+            ' The position tested below is the picked PPRES.Value, against the last sampled one.
             last_pt = lastpt
             PPRES = prompts.AcquirePoint(jigOpt)
             If PPRES.Status = PromptStatus.Keyword Then
@@ -706,6 +707,7 @@ Public Class LiJig_ConPoint2_Conf4
                 ' A keyword only switches the build direction, and the point stays unchanged.
                 Return SamplerStatus.OK
             ElseIf PPRES.Status = PromptStatus.OK Then
+                lastpt = PPRES.Value
                 ' does position differ from previous?
                 If (lastpt - last_pt).Length < 0.001 Then
                     Return SamplerStatus.NoChange

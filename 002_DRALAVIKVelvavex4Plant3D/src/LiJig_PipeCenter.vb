@@ -71,6 +71,8 @@ Public Class LiJig_PipeCenter
             If m_PipeKind = "H" Then
                 ' Lasche ist horizontal oder gerade
                 '----------------------------------------------
+                ' A sloped pipe gives its horizontal direction, so the axes below stay orthonormal.
+                PipeOri = New Vector3d(PipeOri.X, PipeOri.Y, 0).GetNormal
                 m_SupportOri = PipeOri
                 ' This horizontal direction is perpendicular to the pipe. It cannot be zero here,
                 ' because the axis is more than 4° away from Z.

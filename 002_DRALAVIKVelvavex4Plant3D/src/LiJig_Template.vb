@@ -299,7 +299,7 @@ Public MustInherit Class LiJig_Template
             Dim A5 = New Point3d(0.0, -A1.Y, A1.Z)
 
             ' The trapeze spans the full m_width (1000 mm) centred on the pipe. The rods rise
-            ' from its top corners S2 and S4.
+            ' from its top corners S2 and S5.
             Dim S2 = New Point3d(0.0, -Me.m_width / 2, A3.Z)
             Dim S3 = New Point3d(0.0, S2.Y, S2.Z - 100 * Me.m_scaleFactor_MM2AcadUnits)
             Dim S4 = New Point3d(0.0, -S3.Y, S3.Z)
@@ -322,7 +322,7 @@ Public MustInherit Class LiJig_Template
             MyDbObjects.Add(Me.NewLine(S5, S2, Me.m_TrapezeColor))
             'Add Rod from S to B
             MyDbObjects.Add(Me.NewLine(S2, B2, Me.m_RodColor))
-            MyDbObjects.Add(Me.NewLine(S4, B3, Me.m_RodColor))
+            MyDbObjects.Add(Me.NewLine(S5, B3, Me.m_RodColor))
 
             Dim NewMt As Matrix3d = Matrix3d.Displacement(Me.m_PipeCenterPoint.GetAsVector()) * m_RotMat
             For Each MyEntity As Entity In MyDbObjects

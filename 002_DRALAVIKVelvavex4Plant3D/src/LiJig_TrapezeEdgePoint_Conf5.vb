@@ -104,8 +104,8 @@ Public Class LiJig_TrapezeEdgePoint_Conf5
         If Not e.Context.PointComputed Then
             Return
         End If
-        'save last selected point
-        lastpt = e.Context.ComputedPoint
+        'the monitored point is only shown; Sampler keeps the last sampled point in lastpt
+        Dim monitoredPt As Point3d = e.Context.ComputedPoint
         Try
             Dim _SelPt As Point3d
             '   GET SUPPORTS ORIENTATION VECTOR BY CROSS PRODUCT 
@@ -116,7 +116,7 @@ Public Class LiJig_TrapezeEdgePoint_Conf5
             ' frame.
             Dim _mtxA As Matrix3d = Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, SupportOriZ, Vector3d.ZAxis,
                                                                    Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis)
-            Dim tmpPt1 As Point3d = lastpt.TransformBy(_mtxA)
+            Dim tmpPt1 As Point3d = monitoredPt.TransformBy(_mtxA)
             Dim _TrapezeOff As Double = tmpPt1.Z
             ' The trapeze is symmetric about the pipe, so the width is twice the side offset. A
             ' cursor 300 mm to either side shows a width of 600.
@@ -159,6 +159,7 @@ Public Class LiJig_TrapezeEdgePoint_Conf5
             Else
                 '         ok, status isn't keyword: check for regular pt selection or escape
                 If DirPrPtr.Status = PromptStatus.OK Then
+                    lastpt = DirPrPtr.Value
                     '         check whether selected point is not equal to the last sampled point
                     If (lastpt - _currPos).Length < 0.001 Then
                         '             if its same pt, return no changed

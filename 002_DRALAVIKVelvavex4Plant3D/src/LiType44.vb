@@ -297,7 +297,7 @@ Module LiType44
         ecken(0).y = -ecken(0).y
         ecken(1) = ecken(0)
 
-        ecken(1).z = myLI.f4 - myLI.e4
+        ecken(1).z = -myLI.k1 + myLI.U1 - myLI.e4 + myLI.f4
         polygon(3) = Draw2dFuncs.CreateLine(ecken(0), ecken(1), "X")
 
         ecken(0) = ecken(1)
@@ -326,7 +326,7 @@ Module LiType44
         ' shifts the outer slanted edges by s3·sin(epsilon). Example: alpha 40, beta 30 and s3 10
         ' give epsilon 36.87° and delta 6.
         alpha = myLI.C5 + myLI.D5 - myLI.E5 - myLI.s3
-        beta = (myLI.A5 + myLI.f5) / 2
+        beta = (myLI.A5 - myLI.f5) / 2
         epsilon = System.Math.Atan2(beta, alpha)
         delta = myLI.s3 * System.Math.Sin(epsilon)
 

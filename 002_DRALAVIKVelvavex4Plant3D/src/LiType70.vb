@@ -100,7 +100,7 @@ Module LiType70 'Gewindebolzen
         Eck(3).x = -Eck(3).x
 
         'Open outline
-        BoltSolid = Draw3Dobjects.PlaSurProj(4, Eck, Type70Dims.H)
+        BoltSolid = Draw3Dobjects.PlaSurProj(4, Eck, LiEMass)
 
         ' XData für "DRALAVIK"-Teile hinzufügen 
         xDataFuncs.AddXdataToLISEGApart(BoltSolid, strLiArtikel)

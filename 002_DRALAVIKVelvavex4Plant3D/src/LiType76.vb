@@ -71,8 +71,8 @@ Module LiType76 ' Anschweissstuecke
         LoryKV1.Dispose()
 
         ' Ansatzstück K
-        Eck(0).x = -LiBreiteArtikel / 2 - Type76Dims0.k1 : Eck(0).y = -Durchmesser / 2 - Type76Dims0.a2 / 2 - Type76Dims0.k5 / 2 : Eck(0).z = 0
-        ' The profile is in xz, reaching k1 beyond half of LiBreiteArtikel and k4 deep. It is
+        Eck(0).x = -cx / 2 - Type76Dims0.k1 : Eck(0).y = -Durchmesser / 2 - Type76Dims0.a2 / 2 - Type76Dims0.k5 / 2 : Eck(0).z = 0
+        ' The profile is in xz, reaching k1 beyond half of the plate width cx and k4 deep. It is
         ' extruded k5 along y and centred on the plate leg at -Durchmesser/2 - a2/2.
         Eck(1) = Eck(0)
         Eck(1).z = Eck(1).z - Type76Dims0.k4

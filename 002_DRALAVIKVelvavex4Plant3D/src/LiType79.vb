@@ -574,10 +574,10 @@ Module LiType79
 
         new_LiArtikel = Mid(strTemp, 3, 1)
         ' This maps the size character to two characters of the traverse code. Characters not
-        ' listed, such as C, keep their single character, so Traversen_Artikel is then one
-        ' character shorter.
+        ' listed keep their single character, so Traversen_Artikel is then one character
+        ' shorter.
         Select Case new_LiArtikel
-            Case "D"
+            Case "C", "D"
                 new_LiArtikel = "22"
             Case "1"
                 new_LiArtikel = "22"
@@ -650,6 +650,7 @@ Module LiType79
 
 
         Next
+        Hänger.Dispose()
 
 
         LiEMass = Bemassung

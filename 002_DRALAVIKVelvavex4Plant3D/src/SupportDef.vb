@@ -63,11 +63,11 @@ Public Class SupportDef
             ' start.
             acUCSTblRec.XAxis = (pipe.EndPoint - pipe.StartPoint).GetNormal
             ' World Z cannot be the Y axis of a vertical pipe, so Y is taken as X cross world X.
-            ' For a pipe along +Z that is world Y.
+            ' For a pipe along +Z that is world Y. Otherwise Y is the part of world Z square to X.
             If acUCSTblRec.XAxis.IsParallelTo(Vector3d.ZAxis) Then
                 acUCSTblRec.YAxis = acUCSTblRec.XAxis.CrossProduct(Vector3d.XAxis)
             Else
-                acUCSTblRec.YAxis = Geometry.Vector3d.ZAxis
+                acUCSTblRec.YAxis = acUCSTblRec.XAxis.CrossProduct(Geometry.Vector3d.ZAxis).CrossProduct(acUCSTblRec.XAxis).GetNormal
             End If
             ' Set the current UCS to the new UCS
             Dim pVportTblRec As Autodesk.AutoCAD.DatabaseServices.ViewportTableRecord = acTrans.GetObject(acDoc.Editor.ActiveViewportId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
@@ -85,10 +85,9 @@ Public Class SupportDef
     End Sub
     Private Shared Sub PrintInfos4Oid(ByVal oid As ObjectId)
         Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
-        ' Only the last test looks at oid; the first two test the ids stored in GlobObjects.
-        If GlobObjects.SelectedSupportOid.ObjectClass.IsDerivedFrom(RXObject.GetClass(GetType(SupportClasses.DRALAVIK_Support))) Then
+        If oid.ObjectClass.IsDerivedFrom(RXObject.GetClass(GetType(SupportClasses.DRALAVIK_Support))) Then
             ed.WriteMessage(vbCrLf & "Object is a DRALAVIK support !!!!!!!!")
-        ElseIf GlobObjects.SelectedPipeOid.ObjectClass.IsDerivedFrom(RXObject.GetClass(GetType(Support))) Then
+        ElseIf oid.ObjectClass.IsDerivedFrom(RXObject.GetClass(GetType(Support))) Then
             ed.WriteMessage(vbCrLf & "Object is only a Plant3D support !!!!!!!!")
         ElseIf oid.ObjectClass.IsDerivedFrom(RXObject.GetClass(GetType(Pipe))) Then
             ed.WriteMessage(vbCrLf & "Object is a pipe !!!!!!!!")

@@ -304,6 +304,8 @@ Partial Public Class VELVAVEX
         Dim sMethod = System.Reflection.MethodBase.GetCurrentMethod().Name 'Set the method name here
         Dim sType = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.FullName
         LogAndPrint(sType & "." & sMethod & " started")
+        ' Failure unless the support was handed to VELVAVEX below.
+        CreateSupport = -1
 
         Try
             Try
@@ -373,6 +375,7 @@ Partial Public Class VELVAVEX
                         Trapeze2Zoffset, _
                         width, _
                         PipeKind)
+                    CreateSupport = 0
                 End If
             Catch ex As System.Exception
                 ShowExceptionMessage(ex)

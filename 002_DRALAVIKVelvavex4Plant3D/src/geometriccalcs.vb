@@ -64,8 +64,10 @@ Module geometriccalcs
       X1 = (-b + Math.nmWurzel(Math.nmQuadrat(b) - 4 * a * c)) / (2 * c)
       x2 = (-b - Math.nmWurzel(Math.nmQuadrat(b) - 4 * a * c)) / (2 * c)
 
-      Y1 = Math.nmWurzel(wurz - Math.nmQuadrat(X1 - m)) + n
-      y2 = Math.nmWurzel(wurz - Math.nmQuadrat(x2 - m)) + n
+      ' Each y from the tangent line through P, so a point below the centre keeps its side.
+      Y1 = (wurz - (px - m) * (X1 - m)) / (py - n) + n
+      y2 = (wurz - (px - m) * (x2 - m)) / (py - n) + n
+      calc_schnittpunkte = True
    End Function
 
 End Module

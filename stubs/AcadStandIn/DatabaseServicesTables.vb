@@ -1,6 +1,7 @@
 ' Stand-in for the AutoCAD .NET API (not the real product), written for this project:
 ' Autodesk.AutoCAD.DatabaseServices - symbol tables and records, block table records, dictionary, group.
-' Symbol names compare case-insensitively; Has, Item and enumeration see only records that are not erased.
+' Symbol names compare case-insensitively; Has, Item and enumeration see only records that are not erased
+' (IncludingErased sees all).
 
 Imports System.Collections
 Imports Autodesk.AutoCAD.Runtime
@@ -50,6 +51,13 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Database.AddObject(r, Me)
             Next
         End Sub
+
+        ''' <summary>The ids of all records, erased ones included.</summary>
+        Public ReadOnly Property IncludingErased As IEnumerable(Of ObjectId)
+            Get
+                Return m_records.Select(Function(r) r.ObjectId).ToList()
+            End Get
+        End Property
 
         Public Function GetEnumerator() As IEnumerator(Of ObjectId) Implements IEnumerable(Of ObjectId).GetEnumerator
             Return m_records.Where(Function(r) Not r.IsErased).Select(Function(r) r.ObjectId).ToList().GetEnumerator()

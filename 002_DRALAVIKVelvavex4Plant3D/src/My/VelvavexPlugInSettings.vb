@@ -244,14 +244,15 @@ Public Class VelvavexAcadPlugInSettings
         If File.Exists(newPath) Then
             Try
                 Dim x As New XmlSerializer(GetType(ClsVelvavex4AcadGlobalXmlConfig))
-                ' A FileStream is needed to read the XML document.
-                Dim fs As New FileStream(newPath, FileMode.Open, FileAccess.Read)
-                Dim reader As New XmlTextReader(fs)
-                ' With no resolver, DTD or external entity references in the file are not fetched.
-                reader.XmlResolver = Nothing
-                ' Use the Deserialize method to restore the object's state.
-                myxx.m_GlobalConfig = CType(x.Deserialize(reader), ClsVelvavex4AcadGlobalXmlConfig)
-                reader.Close()
+                ' A FileStream is needed to read the XML document. Using closes it on an error too.
+                Using fs As New FileStream(newPath, FileMode.Open, FileAccess.Read)
+                    Dim reader As New XmlTextReader(fs)
+                    ' With no resolver, DTD or external entity references in the file are not fetched.
+                    reader.XmlResolver = Nothing
+                    ' Use the Deserialize method to restore the object's state.
+                    myxx.m_GlobalConfig = CType(x.Deserialize(reader), ClsVelvavex4AcadGlobalXmlConfig)
+                    reader.Close()
+                End Using
 
             Catch ex As System.Exception
                 LogAndPrint(ex)
@@ -268,13 +269,14 @@ Public Class VelvavexAcadPlugInSettings
 
             Try
                 Dim x As New XmlSerializer(GetType(ClsVelvavex4AcadUserXmlConfig))
-                ' A FileStream is needed to read the XML document.
-                Dim fs As New FileStream(m_UserConfigFile, FileMode.Open)
-                Dim reader As New XmlTextReader(fs)
-                reader.XmlResolver = Nothing
-                ' Use the Deserialize method to restore the object's state.
-                myxx.m_UserConfig = CType(x.Deserialize(reader), ClsVelvavex4AcadUserXmlConfig)
-                reader.Close()
+                ' A FileStream is needed to read the XML document. Using closes it on an error too.
+                Using fs As New FileStream(m_UserConfigFile, FileMode.Open)
+                    Dim reader As New XmlTextReader(fs)
+                    reader.XmlResolver = Nothing
+                    ' Use the Deserialize method to restore the object's state.
+                    myxx.m_UserConfig = CType(x.Deserialize(reader), ClsVelvavex4AcadUserXmlConfig)
+                    reader.Close()
+                End Using
 
             Catch ex As System.Exception
                 LogAndPrint(ex)
