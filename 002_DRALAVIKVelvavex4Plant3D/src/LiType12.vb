@@ -34,8 +34,6 @@ Module LiType12
 
         mLI11 = GlobalDbVar.DimDataDb.LiDB_GetType11(strLI11Artikel)
         mLaLi12 = GlobalDbVar.DimDataDb.LiDB_GetType12_9(strLiArtikel12_9)
-        ' The chain pitch for Li_12_haenger, also when the eye insert below is not built first.
-        HaengerN = mLaLi12.n
         mLI71C = GlobalDbVar.DimDataDb.LiDB_GetType71(strLiArtikel71)
         ' With LiKipp = 0, Li_12_oese builds the lower position, with no eye cylinders and no
         ' shift or turn.

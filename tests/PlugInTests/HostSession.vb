@@ -30,12 +30,18 @@ Public Module HostSession
 
     ''' <summary>Starts the host on the project's drawing, types the lines and returns the transcript.</summary>
     Public Function Run(project As String, drawing As String, ParamArray lines() As String) As String
+        Return RunIn(Nothing, project, drawing, lines)
+    End Function
+
+    ''' <summary>As Run, with the host's locale set by LANG (Nothing: the inherited one).</summary>
+    Public Function RunIn(lang As String, project As String, drawing As String, ParamArray lines() As String) As String
         Dim psi As New ProcessStartInfo("bash", String.Format("""{0}"" --project ""{1}"" ""{2}""", Path.Combine(RepoRoot, "start.sh"), project, drawing))
         psi.UseShellExecute = False
         psi.RedirectStandardInput = True
         psi.RedirectStandardOutput = True
         psi.RedirectStandardError = True
         psi.EnvironmentVariables("HOME") = project
+        If lang IsNot Nothing Then psi.EnvironmentVariables("LANG") = lang
         Using p As Process = Process.Start(psi)
             Dim errText = p.StandardError.ReadToEndAsync()
             Dim output = p.StandardOutput.ReadToEndAsync()

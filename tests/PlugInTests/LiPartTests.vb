@@ -31,4 +31,30 @@ Public Class LiPartTests
         Assert.Contains("block=DRALAVIK_112115_E200 extents=(975,-30,-220)-(1025,30,20)", output)
     End Sub
 
+    <Fact>
+    Public Sub PartsFollowTheirDimensionsOnASystemWithDecimalComma()
+        Dim project = NewProject()
+        Dim dwg = Path.Combine(project, "Pipes.dwg")
+        Dim output = RunIn("de_DE.UTF-8", project, dwg,
+                           "LIPART", "@set cbType TYPE34", "@set cbArtNo 341115", "@set tbLdim 350,5", "@click btnInsertPart", "0,0,0",
+                           "@set cbType TYPE70", "@set cbArtNo 701115", "@set tbLdim 250", "@click btnInsertPart", "1000,0,0",
+                           "@set cbType TYPE76001[1234]", "@set cbArtNo 760011", "@click btnInsertPart", "2000,0,0",
+                           "@set cbType TYPE41", "@set cbArtNo 411113", "@click btnInsertPart", "3000,0,0",
+                           "@set cbType TYPE44..5.", "@set cbArtNo 441151", "@click btnInsertPart", "4000,0,0", "@close", "LIST", "SAVE", "QUIT")
+        ' 341115: the length 350,5 reaches the catalog lookup, which takes the 400 row (B 100, H 150).
+        Assert.Contains("block=DRALAVIK_341115_L350_5 extents=(-75,-225.25,-250)-(75,225.25,-150)", output)
+        ' 701115, rectangular: the bolt is as long as the entered L.
+        Assert.Contains("block=DRALAVIK_701115 extents=(980,-15,0)-(1020,15,250)", output)
+        ' 760011: the lugs stand k1 30 beyond the plate width bmin 120.
+        Assert.Contains("block=DRALAVIK_760011_BP100 extents=(1910,-100,-25)-(2090,100,60)", output)
+        ' 411113: a tangent point below its arc's centre stays below it.
+        Assert.Contains("block=DRALAVIK_411113 extents=(2929.7372,-10,-155)-(3034.8902,10,34.9428)", output)
+        ' 441151: both sides of the half ring end at the flange plate, so the part is symmetric in y.
+        Dim lines = File.ReadAllLines(dwg)
+        Dim ring = lines(Array.FindIndex(lines, Function(l) l.Contains("|DRALAVIK_441151|")) + 1).Split("|"c).Skip(3).
+                   Select(Function(p) p.Split(","c).Select(Function(v) Math.Round(Double.Parse(v, Globalization.CultureInfo.InvariantCulture), 3) + 0.0).ToArray()).ToList()
+        Dim side = Function(sign As Integer) New HashSet(Of Tuple(Of Double, Double, Double))(ring.Where(Function(p) sign * p(1) > 0).Select(Function(p) Tuple.Create(p(0), Math.Abs(p(1)), p(2))))
+        Assert.True(side(1).SetEquals(side(-1)))
+    End Sub
+
 End Class

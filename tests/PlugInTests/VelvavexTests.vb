@@ -81,16 +81,23 @@ Public Class VelvavexTests
     <Fact>
     Public Sub JigsPlacePointsByTheirRules()
         Dim project = NewProject()
+        ' Pipe 30 rises at 45 degrees.
+        File.AppendAllText(Path.Combine(project, "Pipes.dwg"), "PIPE|30|0|0,0,0|3000,0,3000|219.1" & vbLf & "ROW|30|4|Pipe" & vbLf)
         Dim output = Run(project, Path.Combine(project, "Pipes.dwg"),
                          "VELVAVEX1", "21", "7000,500,3300", "6500,300,4500",
-                         "VELVAVEX4", "21", "3000,0,3000", "3000,400,3100", "3000,-400,4300", "LIST")
+                         "VELVAVEX4", "21", "3000,0,3000", "3000,400,3100", "3000,-400,4300",
+                         "VELVAVEX1", "30", "1000,0,1000", "1100,0,2500", "LIST")
         ' The pipe center is taken on the pipe axis within the pipe, the top point straight above it.
         Assert.Contains("Support information: Height = 1500", output)
         Dim hanger = Support(output, "H0001").Item2
         Assert.Equal(6000, (hanger(0) + hanger(3)) / 2)
         Assert.Equal(0, (hanger(1) + hanger(4)) / 2)
-        ' A first point of configuration 4 too low for the range keeps the default height, its width counts.
+        ' A first point of configuration 4 too low for the range keeps the default height, its width counts,
+        ' and so does the connection point.
         Assert.Contains("Height 2 = 1300 / Width = 800 / Height 1 = 1500", output)
+        Assert.Contains("ConPt 3000 400 4500", Velvavex(project, "H0002"))
+        ' At the sloped pipe the support stands upright: the point 100 mm along the pipe is 1500 mm high.
+        Assert.Equal(2500, Support(output, "H0003").Item2(5))
     End Sub
 
 End Class
