@@ -131,7 +131,6 @@ Friend Class AdminCheck
                 Dim hElvTypeResult As IntPtr = Marshal.AllocHGlobal(INT_SIZE)
                 OpenProcessToken(GetCurrentProcess(), TOKEN_QUERY, hToken)
                 GetTokenInformation(hToken, TOKEN_INFO_CLASS.TokenElevationType, hElvTypeResult, INT_SIZE, ReturnLengt)
-                CloseHandle(hToken)
                 ElvType = CType(Marshal.ReadInt32(hElvTypeResult), TOKEN_ELEVATION_TYPE)
                 Marshal.FreeHGlobal(hElvTypeResult)
                 RetVal = (ElvType = TOKEN_ELEVATION_TYPE.TokenElevationTypeLimited OrElse ElvType = TOKEN_ELEVATION_TYPE.TokenElevationTypeFull)
