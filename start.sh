@@ -4,5 +4,5 @@
 here=$(cd "$(dirname "$0")" && pwd)
 export MONO_IOMAP=all
 cmd=(mono "$here/stubs/AcadHost/bin/Debug/net48/AcadHost.exe"
-     "$here/002_DRALAVIKVelvavex4Plant3D/src/bin/Debug/net48/DRALAVIKVelvavex4Plant3D.dll" "$@")
+     "$here/DRALAVIKVelvavex4Plant3D/src/bin/Debug/net48/DRALAVIKVelvavex4Plant3D.dll" "$@")
 if [ -z "${DISPLAY:-}" ]; then exec xvfb-run -a "${cmd[@]}"; else exec "${cmd[@]}"; fi

@@ -282,7 +282,7 @@ End Sub
     ''' <remarks></remarks>
     Public Shared Sub lise_RunVelvavex_int()
         ' Cleared at the start of every run, before any check can exit.
-        GlobVars.insertPartManual = False
+        GlobalVars.insertPartManual = False
         LogAndPrint(String.Format("method( {0} ) called, Configno = {1}", _
                                   System.Reflection.MethodBase.GetCurrentMethod().Name, m_LastConfigNo.ToString()))
 

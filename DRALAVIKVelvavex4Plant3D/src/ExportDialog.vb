@@ -5,10 +5,10 @@ Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Runtime
 
-Imports PlantProjectDataObject
+Imports Autodesk.ProcessPower.DataObjects
 
 Imports DRALAVIK.Velvavex4Plant3D.TypeDefs
-Imports PnP3dProjectParts
+Imports Autodesk.ProcessPower.P3dProjectParts
 
 
 ''' <summary>

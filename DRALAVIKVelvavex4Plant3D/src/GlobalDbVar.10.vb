@@ -8,14 +8,14 @@ Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
-Imports DRALAVIK.Custom3Dparts.TypeStructs
+Imports DRALAVIK.Velvavex4Plant3D.TypeStructs
 Imports Autodesk.AutoCAD.Interop
 Imports System.Data.Common
 Imports Autodesk.AutoCAD.GraphicsInterface
 
-Imports PnP3dObjectsMgd
-Imports PnP3dDataLinkManager
-Imports Autodesk.ProcessPower.PnPProjectManager
+Imports Autodesk.ProcessPower.PnP3dObjects
+Imports Autodesk.ProcessPower.PnP3dDataLinks
+Imports Autodesk.ProcessPower.ProjectManager
 
 Partial Friend Module GlobalDbVar
 

@@ -5,7 +5,6 @@ Imports System.Data.Common
 Imports System.Collections.Generic
 
 
-Imports DralavikSupportClasses_V19
 
 Partial Module GlobalDbVar
 

@@ -1,6 +1,5 @@
 Imports System.Data.Common
 
-Imports DRALAVIK.Custom
 Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices

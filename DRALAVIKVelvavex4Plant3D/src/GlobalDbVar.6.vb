@@ -1,10 +1,10 @@
 Imports System.Data.Common
 Imports System.Reflection
-Imports PnP3dDataLinkManagerNs
-Imports DralavikSupportClassesNs
+Imports Autodesk.ProcessPower.PnP3dDataLinks
+Imports DRALAVIK.Velvavex4Plant3D.SupportClasses
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports System.Xml.XPath
-Imports PnP3dObjectsNs
+Imports Autodesk.ProcessPower.PnP3dObjects
 Imports System.Globalization
 
 Partial Module GlobalDbVar

@@ -12,7 +12,7 @@ Imports Autodesk.AutoCAD.GraphicsInterface
 Imports Autodesk.ProcessPower.ProjectManager
 Imports Autodesk.ProcessPower.DataObjects
 Imports Autodesk.ProcessPower.P3dProjectParts
-Imports Autodesk.ProcessPower.P3dObjects
+Imports Autodesk.ProcessPower.PnP3dObjects
 Partial Module L3DfileFuncs
     Public Function NameOfCombination() As String
         ' The label depends on the UseGroup setting.

@@ -1,4 +1,4 @@
-Imports DRALAVIK.GlobalFunctions
+Imports DRALAVIK.Velvavex4Plant3D.GlobalFunctions
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry

@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports System.Math
 
 
-Imports TypeStructs
+Imports DRALAVIK.Velvavex4Plant3D.TypeStructs
 
 
 Module LiType39

@@ -1,5 +1,5 @@
 Imports Autodesk.AutoCAD.DatabaseServices
-Imports TypeStructs
+Imports DRALAVIK.Velvavex4Plant3D.TypeStructs
 '
 Module LiType40
 #Region "Li40-HALBSCHELLE KOMPLETT ZUM SCHWEISSEN (AB DN 100)"

@@ -2,7 +2,7 @@ Imports System.Math
 
 Imports Autodesk.AutoCAD.DatabaseServices
 
-Imports TypeStructs
+Imports DRALAVIK.Velvavex4Plant3D.TypeStructs
 Module LiType42
 #Region "Li__IP-Isolierzwischenplatte"
     '

@@ -3,8 +3,6 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.ProcessPower.PnP3dObjects
-Imports Autodesk.ProcessPower.PnPDataObjects
-Imports Autodesk.ProcessPower.PnPDataLinks
 Imports Autodesk.ProcessPower.PlantInstance
 Imports Autodesk.ProcessPower.ProjectManager
 Imports Autodesk.ProcessPower.DataObjects

@@ -7,7 +7,7 @@ Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Colors
 Imports Autodesk.ProcessPower.DataLinks
-Imports Autodesk.ProcessPower.PnP3dDataLinkManager
+Imports Autodesk.ProcessPower.PnP3dDataLinks
 Imports Autodesk.AutoCAD.Geometry.Tolerance
 Imports Autodesk.ProcessPower.PlantInstance
 Imports Autodesk.ProcessPower.PartsRepository

@@ -317,11 +317,11 @@ Partial Public Class VELVAVEX
                 Dim sMarkNo As String = ""
                 ' ReDim to -1 leaves an empty array, so each run starts with no parts from a
                 ' previous run.
-                ReDim GlobVars.PartListData(-1)                 '  for Supports (L3P included)
+                ReDim GlobalVars.PartListData(-1)                 '  for Supports (L3P included)
                 Dim PartStruct(-1) As L3DfileFuncs.PartStructure
 
                 ' Replaced with a new instance each run, so no support data carries over.
-                GlobVars.Supportdata = New TSupportdata
+                GlobalVars.Supportdata = New TSupportdata
 
                 Dim PipeCenter As Point3d
                 Dim SupportOrientation As Vector3d
@@ -337,11 +337,11 @@ Partial Public Class VELVAVEX
 
                 ' A non-zero Dbok stops before DBopen. The outer Finally still calls DBclose
                 ' on this exit.
-                If GlobDbVar.DimDataDb.Dbok <> 0 Then
+                If GlobalDbVar.DimDataDb.Dbok <> 0 Then
                     MsgBox(My.Resources.CanTOpenTheDatabaseExitingFunction)
                     Exit Function
                 End If
-                GlobDbVar.DimDataDb.DBopen()
+                GlobalDbVar.DimDataDb.DBopen()
 
                 PipeKind = ""
 
@@ -383,7 +383,7 @@ Partial Public Class VELVAVEX
 
         Finally
             ' Runs on every path, including exceptions and the early exit on Dbok.
-            GlobDbVar.DimDataDb.DBclose()
+            GlobalDbVar.DimDataDb.DBclose()
         End Try
 
     End Function

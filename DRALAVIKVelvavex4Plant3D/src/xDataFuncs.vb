@@ -1,5 +1,3 @@
-Imports DRALAVIK.Data
-Imports DRALAVIK.Support
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
@@ -16,7 +14,6 @@ Imports Autodesk.AutoCAD.GraphicsSystem
 Imports Autodesk.AutoCAD.Windows
 Imports System.Runtime.InteropServices
 Imports Autodesk.Aec.ApplicationServices
-Imports DralavikAutoCADExtensionMethods
 
 Partial Module xDataFuncs
 
