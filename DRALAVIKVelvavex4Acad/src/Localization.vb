@@ -5,9 +5,7 @@ Module Localization
 
         If strDecimalSeparator = "" Then
             ' CStr follows the current culture, so character 2 of 1.3 is the separator.
-            Dim locDbl As Double = 1.3
-            Dim locStr As String = CStr(locDbl)
-            strDecimalSeparator = Mid(locStr, 2, 1)
+            strDecimalSeparator = Mid(CStr(1.3), 2, 1)
         End If
 
         DecimalSeparator = strDecimalSeparator
