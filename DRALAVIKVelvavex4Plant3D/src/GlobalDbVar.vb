@@ -254,9 +254,7 @@ Partial Module GlobalDbVar
         End Function
 
         Public Function TableName(ByVal strArtNo As String) As String
-            Dim strTable As String
-            strTable = "TYP" & strLiTyp(strArtNo)
-            Return strTable
+            Return "TYP" & strLiTyp(strArtNo)
         End Function
 
         Public Function strSqlSelect(ByVal strArtNo As String) As String
