@@ -159,94 +159,94 @@ Partial Module GlobalDbVar
         ''' </summary>
         Public Function strLiTyp(ByVal strArtNo As String) As String
 
-            Dim strTmp As String
-            Dim strTmp2 As String
+            Dim strPrefix As String
+            Dim strSuffix As String
             Dim strType As String
 
             ' Left, Right and Mid do not throw on short input. Mid past the end yields "", and ""
             ' sorts below any digit, so "" < "3" is true.
-            strTmp = Left(strArtNo, 2)
-            strTmp2 = Right(strArtNo, 3)
-            strType = strTmp
+            strPrefix = Left(strArtNo, 2)
+            strSuffix = Right(strArtNo, 3)
+            strType = strPrefix
             ' This double negative is true only when the last three characters are "-IP"; that
             ' suffix wins over every prefix rule below.
-            If Not strTmp2 <> "-IP" Then
+            If Not strSuffix <> "-IP" Then
                 strType = "__IP"
-            ElseIf strTmp = "42" And Mid(strArtNo, 3, 2) = "00" Then
-                strType = strTmp & "00"
-            ElseIf (strTmp = "12" Or strTmp = "13" Or strTmp = "14") And Mid(strArtNo, 4, 1) = "9" Then
+            ElseIf strPrefix = "42" And Mid(strArtNo, 3, 2) = "00" Then
+                strType = strPrefix & "00"
+            ElseIf (strPrefix = "12" Or strPrefix = "13" Or strPrefix = "14") And Mid(strArtNo, 4, 1) = "9" Then
                 strType = "12_9"
-            ElseIf (strTmp = "12" Or strTmp = "13" Or strTmp = "14") And Mid(strArtNo, 4, 1) <> "9" Then
+            ElseIf (strPrefix = "12" Or strPrefix = "13" Or strPrefix = "14") And Mid(strArtNo, 4, 1) <> "9" Then
                 strType = "12"
-            ElseIf strTmp = "16" And Right(strArtNo, 1) = "9" Then
-                strType = strTmp & "_9"
-            ElseIf strTmp = "16" And (Mid(strArtNo, 5, 1) = "1" Or Mid(strArtNo, 5, 1) = "5") Then
-                strType = strTmp & "_15"
-            ElseIf strTmp = "16" And (Mid(strArtNo, 5, 1) = "2" Or Mid(strArtNo, 5, 1) = "6") Then
-                strType = strTmp & "_25"
-            ElseIf strTmp = "19" And (Mid(strArtNo, 5, 1) = "3" Or Mid(strArtNo, 5, 1) = "4" Or Mid(strArtNo, 5, 1) = "7" Or Mid(strArtNo, 5, 1) = "8") Then
-                strType = strTmp & "_G"
-            ElseIf strTmp = "20" And Mid(strArtNo, 4, 1) = "2" Then
-                strType = strTmp & "2"
-            ElseIf strTmp = "20" And Mid(strArtNo, 4, 1) = "9" Then
-                strType = strTmp & "9"
-            ElseIf strTmp = "27" And Mid(strArtNo, 4, 1) = "2" Then
-                strType = strTmp & "_2"
-            ElseIf strTmp = "27" And Mid(strArtNo, 4, 1) = "9" Then
-                strType = strTmp & "_9"
-            ElseIf strTmp = "29" And Mid(strArtNo, 4, 1) <> "9" And (Mid(strArtNo, 5, 1) = "1" Or Mid(strArtNo, 5, 1) = "5") Then
-                strType = strTmp & "_1"
-            ElseIf strTmp = "29" And Mid(strArtNo, 4, 1) <> "9" And (Mid(strArtNo, 5, 1) = "2" Or Mid(strArtNo, 5, 1) = "6") Then
-                strType = strTmp & "_2"
-            ElseIf strTmp = "29" And Mid(strArtNo, 4, 1) = "9" Then
-                strType = strTmp & "_9"
-            ElseIf strTmp = "41" And Mid(strArtNo, 6, 1) < "3" Then
-                strType = strTmp & "_1"
-            ElseIf strTmp = "41" And Mid(strArtNo, 6, 1) >= "3" Then
-                strType = strTmp & "_3"
-            ElseIf strTmp = "42" And Mid(strArtNo, 3, 2) = "00" Then
-                strType = strTmp & "_00"
-            ElseIf strTmp = "42" And Mid(strArtNo, 5, 2) = "17" Then
-                strType = strTmp & "_17"
-            ElseIf strTmp = "44" And Mid(strArtNo, 5, 1) = "5" Then
-                strType = strTmp & "_5"
-            ElseIf strTmp = "49" And Mid(strArtNo, 5, 2) < "10" Then
-                strType = strTmp & "_0"
-            ElseIf strTmp = "49" And Mid(strArtNo, 6, 1) < "3" Then
-                strType = strTmp & "_1"
-            ElseIf strTmp = "49" And Mid(strArtNo, 6, 1) >= "3" Then
-                strType = strTmp & "_2"
-            ElseIf strTmp = "41" And Mid(strArtNo, 5, 2) = "17" Or strTmp = "53" Or strTmp = "54" Or strTmp = "57" Then
-                strType = strTmp & "_" & Right(strArtNo, 2)
-            ElseIf strTmp = "79" And Mid(strArtNo, 5, 2) = "11" Or strTmp = "79" And Mid(strArtNo, 5, 2) = "21" _
-                                        Or strTmp = "79" And Mid(strArtNo, 5, 2) = "51" Or strTmp = "79" And Mid(strArtNo, 5, 2) = "61" Then
-                strType = strTmp & "_11"
-            ElseIf strTmp = "79" And Right(strArtNo, 1) = "5" Then
-                strType = strTmp & "_15"
-            ElseIf strTmp = "79" And Mid(strArtNo, 5, 2) = "19" Or strTmp = "79" And Mid(strArtNo, 5, 2) = "29" _
-                                        Or strTmp = "79" And Mid(strArtNo, 5, 2) = "59" Or strTmp = "79" And Mid(strArtNo, 5, 2) = "69" Then
-                strType = strTmp & "_19"
-            ElseIf strTmp = "79" And Mid(strArtNo, 5, 2) = "17" Or strTmp = "79" And Mid(strArtNo, 5, 2) = "27" _
-                                        Or strTmp = "79" And Mid(strArtNo, 5, 2) = "57" Or strTmp = "79" And Mid(strArtNo, 5, 2) = "67" Then
-                strType = strTmp & "_17"
-            ElseIf strTmp = "79" And Right(strArtNo, 1) = "6" Then
-                strType = strTmp & "_26"
-            ElseIf strTmp = "79" And Right(strArtNo, 1) = "7" Then
-                strType = strTmp & "_37"
-            ElseIf strTmp = "79" And Mid(strArtNo, 5, 2) = "34" Or strTmp = "79" And Mid(strArtNo, 5, 2) = "39" Or strTmp = "79" And Mid(strArtNo, 5, 2) = "84" Or strTmp = "79" And Mid(strArtNo, 5, 2) = "89" Then
-                strType = strTmp & "_34_39"
-            ElseIf strTmp = "44..5." And Mid(strArtNo, 5, 1) = "5" Then
-                strType = strTmp & "_5"
-            ElseIf strTmp = "58" And Mid(strArtNo, 6, 1) = "1" Or strTmp = "58" And Mid(strArtNo, 6, 1) = "2" Then
-                strType = strTmp & "_12"
-            ElseIf strTmp = "58" Then
-                strType = strTmp & "_3456"
-            ElseIf strTmp = "66" Or strTmp = "67" Then
+            ElseIf strPrefix = "16" And Right(strArtNo, 1) = "9" Then
+                strType = strPrefix & "_9"
+            ElseIf strPrefix = "16" And (Mid(strArtNo, 5, 1) = "1" Or Mid(strArtNo, 5, 1) = "5") Then
+                strType = strPrefix & "_15"
+            ElseIf strPrefix = "16" And (Mid(strArtNo, 5, 1) = "2" Or Mid(strArtNo, 5, 1) = "6") Then
+                strType = strPrefix & "_25"
+            ElseIf strPrefix = "19" And (Mid(strArtNo, 5, 1) = "3" Or Mid(strArtNo, 5, 1) = "4" Or Mid(strArtNo, 5, 1) = "7" Or Mid(strArtNo, 5, 1) = "8") Then
+                strType = strPrefix & "_G"
+            ElseIf strPrefix = "20" And Mid(strArtNo, 4, 1) = "2" Then
+                strType = strPrefix & "2"
+            ElseIf strPrefix = "20" And Mid(strArtNo, 4, 1) = "9" Then
+                strType = strPrefix & "9"
+            ElseIf strPrefix = "27" And Mid(strArtNo, 4, 1) = "2" Then
+                strType = strPrefix & "_2"
+            ElseIf strPrefix = "27" And Mid(strArtNo, 4, 1) = "9" Then
+                strType = strPrefix & "_9"
+            ElseIf strPrefix = "29" And Mid(strArtNo, 4, 1) <> "9" And (Mid(strArtNo, 5, 1) = "1" Or Mid(strArtNo, 5, 1) = "5") Then
+                strType = strPrefix & "_1"
+            ElseIf strPrefix = "29" And Mid(strArtNo, 4, 1) <> "9" And (Mid(strArtNo, 5, 1) = "2" Or Mid(strArtNo, 5, 1) = "6") Then
+                strType = strPrefix & "_2"
+            ElseIf strPrefix = "29" And Mid(strArtNo, 4, 1) = "9" Then
+                strType = strPrefix & "_9"
+            ElseIf strPrefix = "41" And Mid(strArtNo, 6, 1) < "3" Then
+                strType = strPrefix & "_1"
+            ElseIf strPrefix = "41" And Mid(strArtNo, 6, 1) >= "3" Then
+                strType = strPrefix & "_3"
+            ElseIf strPrefix = "42" And Mid(strArtNo, 3, 2) = "00" Then
+                strType = strPrefix & "_00"
+            ElseIf strPrefix = "42" And Mid(strArtNo, 5, 2) = "17" Then
+                strType = strPrefix & "_17"
+            ElseIf strPrefix = "44" And Mid(strArtNo, 5, 1) = "5" Then
+                strType = strPrefix & "_5"
+            ElseIf strPrefix = "49" And Mid(strArtNo, 5, 2) < "10" Then
+                strType = strPrefix & "_0"
+            ElseIf strPrefix = "49" And Mid(strArtNo, 6, 1) < "3" Then
+                strType = strPrefix & "_1"
+            ElseIf strPrefix = "49" And Mid(strArtNo, 6, 1) >= "3" Then
+                strType = strPrefix & "_2"
+            ElseIf strPrefix = "41" And Mid(strArtNo, 5, 2) = "17" Or strPrefix = "53" Or strPrefix = "54" Or strPrefix = "57" Then
+                strType = strPrefix & "_" & Right(strArtNo, 2)
+            ElseIf strPrefix = "79" And Mid(strArtNo, 5, 2) = "11" Or strPrefix = "79" And Mid(strArtNo, 5, 2) = "21" _
+                                        Or strPrefix = "79" And Mid(strArtNo, 5, 2) = "51" Or strPrefix = "79" And Mid(strArtNo, 5, 2) = "61" Then
+                strType = strPrefix & "_11"
+            ElseIf strPrefix = "79" And Right(strArtNo, 1) = "5" Then
+                strType = strPrefix & "_15"
+            ElseIf strPrefix = "79" And Mid(strArtNo, 5, 2) = "19" Or strPrefix = "79" And Mid(strArtNo, 5, 2) = "29" _
+                                        Or strPrefix = "79" And Mid(strArtNo, 5, 2) = "59" Or strPrefix = "79" And Mid(strArtNo, 5, 2) = "69" Then
+                strType = strPrefix & "_19"
+            ElseIf strPrefix = "79" And Mid(strArtNo, 5, 2) = "17" Or strPrefix = "79" And Mid(strArtNo, 5, 2) = "27" _
+                                        Or strPrefix = "79" And Mid(strArtNo, 5, 2) = "57" Or strPrefix = "79" And Mid(strArtNo, 5, 2) = "67" Then
+                strType = strPrefix & "_17"
+            ElseIf strPrefix = "79" And Right(strArtNo, 1) = "6" Then
+                strType = strPrefix & "_26"
+            ElseIf strPrefix = "79" And Right(strArtNo, 1) = "7" Then
+                strType = strPrefix & "_37"
+            ElseIf strPrefix = "79" And Mid(strArtNo, 5, 2) = "34" Or strPrefix = "79" And Mid(strArtNo, 5, 2) = "39" Or strPrefix = "79" And Mid(strArtNo, 5, 2) = "84" Or strPrefix = "79" And Mid(strArtNo, 5, 2) = "89" Then
+                strType = strPrefix & "_34_39"
+            ElseIf strPrefix = "44..5." And Mid(strArtNo, 5, 1) = "5" Then
+                strType = strPrefix & "_5"
+            ElseIf strPrefix = "58" And Mid(strArtNo, 6, 1) = "1" Or strPrefix = "58" And Mid(strArtNo, 6, 1) = "2" Then
+                strType = strPrefix & "_12"
+            ElseIf strPrefix = "58" Then
+                strType = strPrefix & "_3456"
+            ElseIf strPrefix = "66" Or strPrefix = "67" Then
                 strType = "65"
-            ElseIf strTmp = "76" And Mid(strArtNo, 3, 2) = "00" Then
-                strType = strTmp & "0"
-            ElseIf strTmp = "76" Then
-                strType = strTmp & "1"
+            ElseIf strPrefix = "76" And Mid(strArtNo, 3, 2) = "00" Then
+                strType = strPrefix & "0"
+            ElseIf strPrefix = "76" Then
+                strType = strPrefix & "1"
             End If
 
             Return strType
