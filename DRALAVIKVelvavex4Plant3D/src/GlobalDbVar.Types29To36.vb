@@ -302,11 +302,11 @@ Partial Module GlobalDbVar
                     CreateDbCommandObject(strSql)
                     Using rdr As DbDataReader = _
                         CreateDbDataReader(ldcm)
-                        Dim caught As Boolean = False
+                        Dim found As Boolean = False
                         While rdr.Read
                             ' This is set for any row returned, even one that does not win. So the
                             ' error below is raised only when the query yields no row at all.
-                            caught = True
+                            found = True
                             ' The length test is repeated here, so the pick does not depend on the
                             ' SQL filter alone. Example: rows with L 400 and 320 and a CurrentLdim
                             ' of 300 give L = 320.
@@ -347,7 +347,7 @@ Partial Module GlobalDbVar
                         End While
                         ' If rows came back but none beat the start value, no exception is raised.
                         ' The record then keeps L = 99999 and its other fields at their defaults.
-                        If Not caught Then
+                        If Not found Then
                             LiDB_GetType34 = Nothing
                             ' This message is built from literal English text, unlike the other
                             ' readers, which take a format string from resources.
