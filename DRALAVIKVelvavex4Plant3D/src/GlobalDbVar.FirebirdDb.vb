@@ -268,12 +268,12 @@ Partial Friend Module GlobalDbVar
         ''' <returns></returns>
         ''' <remarks></remarks>
         Public Overrides Function CreateDbCommandObject(ByVal strSQL As String) As DbCommand
-            Dim olecmd As New FirebirdSql.Data.FirebirdClient.FbCommand
-            olecmd.CommandText = strSQL
+            Dim fbCmd As New FirebirdSql.Data.FirebirdClient.FbCommand
+            fbCmd.CommandText = strSQL
             ' The command is bound to m_conn, not to a new connection. m_conn has to be open
             ' before the command is executed.
-            olecmd.Connection = m_conn
-            Return olecmd
+            fbCmd.Connection = m_conn
+            Return fbCmd
         End Function
 
         '''<summary>
