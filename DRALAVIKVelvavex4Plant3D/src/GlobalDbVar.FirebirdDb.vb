@@ -54,7 +54,6 @@ Partial Friend Module GlobalDbVar
                         If Typ79_34_39.l > RoheisenLagerungenDataReader("l") And
                             RoheisenLagerungenDataReader("l") >= CurrentLdim Then
                             Typ79_34_39.l = RoheisenLagerungenDataReader("l")
-                            Typ79_34_39.l = RoheisenLagerungenDataReader("l")
                             Typ79_34_39.TypNr = RoheisenLagerungenDataReader("TypNr")
                             ' The catalog text columns may be NULL in the table. They are mapped
                             ' to an empty string because CStr on DBNull throws.
