@@ -1014,10 +1014,6 @@ Err_cbType_SelectedIndexChanged:
                                                         strBuffer = strBuffer & "_" & "E" & tbEdim.Text
                                                     End If
 
-                                                    Dim bdpt(2) As Double
-                                                    bdpt(0) = 0.0
-                                                    bdpt(1) = 0.0
-                                                    bdpt(2) = 0.0
                                                     ' A font height of 0 is replaced by 25 before the
                                                     ' drawing is saved.
                                                     If My.VelvavexAcadPlugInSettings.HangermarkFontHeight = 0 Then My.VelvavexAcadPlugInSettings.HangermarkFontHeight = 25
@@ -1038,17 +1034,10 @@ Err_cbType_SelectedIndexChanged:
                                                     ' is still saved.
                                                     Try
 
-                                                        Dim bpt(2) As Double
-                                                        bpt(0) = -1.0
-                                                        bpt(1) = -1.0
-                                                        bpt(2) = 1.0
-
                                                         Dim acAcadDoc As Autodesk.AutoCAD.Interop.AcadDocument
 
                                                         acAcadDoc = MyDoc.GetAcadDocument
 
-                                                        Dim acadApp As Autodesk.AutoCAD.Interop.AcadApplication
-                                                        acadApp = Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication
                                                         Dim strCmd As String
                                                         ' Switches the new document to the south-west
                                                         ' isometric view before saving.
