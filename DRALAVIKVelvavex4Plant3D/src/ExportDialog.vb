@@ -743,15 +743,13 @@ Err_cbType_SelectedIndexChanged:
         pInsPos(1) = 0
         pInsPos(2) = 0
 
-        Dim pl As Object
-        pl = pInsPos
         t.x = 0
         t.y = 0
         t.z = 0
 
-        t.x = pl(0)
-        t.y = pl(1)
-        t.z = pl(2)
+        t.x = pInsPos(0)
+        t.y = pInsPos(1)
+        t.z = pInsPos(2)
 
 
         Dim eDIM1 As Double
@@ -1038,11 +1036,9 @@ Err_cbType_SelectedIndexChanged:
 
                                                         acAcadDoc = MyDoc.GetAcadDocument
 
-                                                        Dim strCmd As String
                                                         ' Switches the new document to the south-west
                                                         ' isometric view before saving.
-                                                        strCmd = "_-view _swiso "
-                                                        acAcadDoc.SendCommand(strCmd)
+                                                        acAcadDoc.SendCommand("_-view _swiso ")
                                                     Catch ex As Exception
                                                         LogAndPrint(ex)
                                                         LogAndPrint(">>>>>>>>>>>>> Change view error : " & cbArtNo.Text & vbCr & Err.Number & " : " & Err.Description & " <<<<<<<<<<<<<<<<<<<<<<<<<")
