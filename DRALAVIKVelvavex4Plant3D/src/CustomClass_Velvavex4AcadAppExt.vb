@@ -104,8 +104,6 @@ Public MustInherit Class CustomClass_Velvavex4AcadAppExt
     Dim strClas As String = System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.FullName
     LogAndPrint(strClas & "." & strMeth & " started")
 
-    Dim thisAppDomain As AppDomain = AppDomain.CurrentDomain
-
     Try
       ' Settings are loaded first because the logging calls below read them.
       My.VelvavexAcadPlugInSettings.Initialize()
@@ -121,8 +119,7 @@ Public MustInherit Class CustomClass_Velvavex4AcadAppExt
       My.User.InitializeWithWindowsUser()
 
 
-      Dim MyAssembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-      Dim assemblyPath As String = MyAssembly.Location
+      Dim assemblyPath As String = System.Reflection.Assembly.GetExecutingAssembly().Location
 
       If My.VelvavexAcadPlugInSettings.LoggingEnabled Then
         ' Only this line depends on LoggingEnabled; the LogAndPrint calls below are made either
