@@ -194,7 +194,6 @@ Public MustInherit Class CustomClass_Velvavex4AcadAppExt
     DocEventMgr.DisableEventHandling()
     DocEventMgr = Nothing
   End Sub
-  ' ** end of [Class Velvavex4AcadAppExt]**
 
 #End Region 'Methods
 
