@@ -105,13 +105,13 @@ Public Class ExportDialog
         Dim objRow As DataRowView
         objRow = cbType.SelectedItem
 
-        LogAndPrint("id            " & objRow.Row("id").ToString() & Chr(13) & Chr(10) & _
-                    "TypSchluessel " & objRow.Row("TypSchluessel").ToString() & Chr(13) & Chr(10) & _
-                    "TabName       " & objRow.Row("TabName").ToString() & Chr(13) & Chr(10) & _
-                    "ManSelAllowed " & objRow.Row("ManSelAllowed").ToString() & Chr(13) & Chr(10) & _
-                    "BlockPos      " & objRow.Row("BlockPos").ToString() & Chr(13) & Chr(10) & _
-                    "Edim          " & objRow.Row("Edim").ToString() & Chr(13) & Chr(10) & _
-                    "Ldim          " & objRow.Row("Ldim").ToString() & Chr(13) & Chr(10) & _
+        LogAndPrint("id            " & objRow.Row("id").ToString() & vbCrLf & _
+                    "TypSchluessel " & objRow.Row("TypSchluessel").ToString() & vbCrLf & _
+                    "TabName       " & objRow.Row("TabName").ToString() & vbCrLf & _
+                    "ManSelAllowed " & objRow.Row("ManSelAllowed").ToString() & vbCrLf & _
+                    "BlockPos      " & objRow.Row("BlockPos").ToString() & vbCrLf & _
+                    "Edim          " & objRow.Row("Edim").ToString() & vbCrLf & _
+                    "Ldim          " & objRow.Row("Ldim").ToString() & vbCrLf & _
                     "T_71_72       " & objRow.Row("T_71_72").ToString())
 
         ' The BlockPos, Edim and Ldim columns of the type row decide which input groups are shown.
@@ -874,13 +874,13 @@ Err_cbType_SelectedIndexChanged:
                         cbType.SelectedIndex = iType
                         objRow = cbType.SelectedItem
 
-                        LogAndPrint("id            " & objRow.Row("id").ToString() & Chr(13) & Chr(10) & _
-                                    "TypSchluessel " & objRow.Row("TypSchluessel").ToString() & Chr(13) & Chr(10) & _
-                                    "TabName       " & objRow.Row("TabName").ToString() & Chr(13) & Chr(10) & _
-                                    "ManSelAllowed " & objRow.Row("ManSelAllowed").ToString() & Chr(13) & Chr(10) & _
-                                    "BlockPos      " & objRow.Row("BlockPos").ToString() & Chr(13) & Chr(10) & _
-                                    "Edim          " & objRow.Row("Edim").ToString() & Chr(13) & Chr(10) & _
-                                    "Ldim          " & objRow.Row("Ldim").ToString() & Chr(13) & Chr(10) & _
+                        LogAndPrint("id            " & objRow.Row("id").ToString() & vbCrLf & _
+                                    "TypSchluessel " & objRow.Row("TypSchluessel").ToString() & vbCrLf & _
+                                    "TabName       " & objRow.Row("TabName").ToString() & vbCrLf & _
+                                    "ManSelAllowed " & objRow.Row("ManSelAllowed").ToString() & vbCrLf & _
+                                    "BlockPos      " & objRow.Row("BlockPos").ToString() & vbCrLf & _
+                                    "Edim          " & objRow.Row("Edim").ToString() & vbCrLf & _
+                                    "Ldim          " & objRow.Row("Ldim").ToString() & vbCrLf & _
                                     "T_71_72       " & objRow.Row("T_71_72").ToString())
 
                         ' A type with an L dimension gets three variants, min, midpoint and max;
