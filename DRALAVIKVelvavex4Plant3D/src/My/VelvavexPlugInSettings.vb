@@ -186,7 +186,7 @@ Public Class VelvavexAcadPlugInSettings
             ' UTF-8 output, indented by one tab per level.
             writer.Formatting = Formatting.Indented
             writer.Indentation = 1
-            writer.IndentChar = Chr(9)
+            writer.IndentChar = ControlChars.Tab
 
             ' serialize
             x.Serialize(writer, myxx.m_UserConfig)
