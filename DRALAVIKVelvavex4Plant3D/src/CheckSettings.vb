@@ -19,7 +19,7 @@ Public Class CheckSettings
     ''' search log line.
     ''' </summary>
     Public Shared Sub CheckDoc4DralavikSupportLayer(ByVal OnlyInfo As Boolean)
-        Dim MydocFound As Boolean = False
+        Dim LayerFound As Boolean = False
         LogAndPrint(String.Format("Search for layer {0} in document ...", My.VelvavexAcadPlugInSettings.Layer_Support))
 
         Dim mydoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
@@ -36,7 +36,7 @@ Public Class CheckSettings
                         ' Both names are upper-cased, so a layer named "support" matches a setting
                         ' of "SUPPORT". The first match ends the search.
                         If My.VelvavexAcadPlugInSettings.Layer_Support.ToUpper = acLyrTblRec.Name.ToUpper Then
-                            MydocFound = True
+                            LayerFound = True
                             Exit For
                         End If
                     Next
@@ -46,7 +46,7 @@ Public Class CheckSettings
 
             ' OnlyInfo picks the output. True writes to the command line. False shows an alert and
             ' then opens the settings dialog.
-            If Not MydocFound Then
+            If Not LayerFound Then
                 If OnlyInfo Then
                     mydoc.Editor.WriteMessage(vbNewLine & My.Resources.Velvavex4AcadSelectedLayerForDRALAVIKSupportsNo)
                 Else
