@@ -145,7 +145,7 @@ Public Class ObjectEventManager
         If Not rb Is Nothing Then
           ' get Hanger and Velvavex_OLE
           Dim ID_Inst As ObjectId = Nothing
-          Dim LdirtPath As String = ""
+          Dim HangerMarkNo As String = ""
           Dim indx As Integer = -1
           Try
 
@@ -166,7 +166,7 @@ Public Class ObjectEventManager
                 ' 1000).
                 If ihangerStr + 1 = indexXDaten And tV.TypeCode = DxfCode.ExtendedDataAsciiString Then
                   ID_Inst = e.DBObject.ObjectId
-                  LdirtPath = tV.Value
+                  HangerMarkNo = tV.Value
                   ' The loop stops here, so a "VELVAVEX_OLE" marker is only seen if it comes before
                   ' the hanger value. For example, [app, "VELVAVEX_OLE", "Hangermark", "H-12"] is
                   ' recorded, but [app, "Hangermark", "H-12", "VELVAVEX_OLE"] is not.
@@ -178,8 +178,8 @@ Public Class ObjectEventManager
 
               ' An entry is stored only when both the VELVAVEX_OLE marker and a non-empty hanger
               ' value were found.
-              If indx <> -1 And Not IsNothing(ID_Inst) And LdirtPath <> "" Then
-                m_oids.Add(New KeyValuePair(Of ObjectId, String)(ID_Inst, LdirtPath))
+              If indx <> -1 And Not IsNothing(ID_Inst) And HangerMarkNo <> "" Then
+                m_oids.Add(New KeyValuePair(Of ObjectId, String)(ID_Inst, HangerMarkNo))
               End If
             End If
 
