@@ -81,8 +81,8 @@ Public Class ExportDialog
         lEdimInfo.Text = ""
         lLdimInfo.Text = ""
 
-        Dim EqualDimChanging As Boolean
-        EqualDimChanging = DimChanging
+        Dim SavedDimChanging As Boolean
+        SavedDimChanging = DimChanging
         DimChanging = True ' to avoid that change in sizes will be recalculated
 
         Dim iCurrentSelectionIndex As Integer
@@ -91,7 +91,7 @@ Public Class ExportDialog
 
         ' With no selection, restore the flag and leave the controls unchanged.
         If iCurrentSelectionIndex < 0 Then
-            DimChanging = EqualDimChanging
+            DimChanging = SavedDimChanging
             Exit Sub
         End If
 
@@ -176,11 +176,11 @@ Public Class ExportDialog
         ' An empty list makes this throw, which lands in the error handler below.
         cbArtNo.SelectedIndex = 0
 
-        DimChanging = EqualDimChanging
+        DimChanging = SavedDimChanging
 
         Exit Sub
 Err_cbType_SelectedIndexChanged:
-        DimChanging = EqualDimChanging
+        DimChanging = SavedDimChanging
         MsgBox(My.Resources.Error_during_filling_the_combobox_for_part_numbers, vbCritical)
 
     End Sub
@@ -679,10 +679,10 @@ Err_cbType_SelectedIndexChanged:
     ''' adding anything when a required input is missing or the part number is not in the list.
     ''' </summary>
     Private Sub btnInsertPart_Click(ByVal db As Database)
-        Dim inm As String
+        Dim artNo As String
         Dim dm(3, 3) As Double
 
-        Dim fout As Boolean
+        Dim wasVisible As Boolean
         Dim t As Vector
 
         ' damit bei beliebigen Artikeln die Werte abgefragt werden
@@ -730,12 +730,12 @@ Err_cbType_SelectedIndexChanged:
             Exit Sub
         End If
 
-        inm = cbArtNo.Text
+        artNo = cbArtNo.Text
 
         ' The dialog is hidden during creation and shown again only if it was visible before.
         If Me.Visible Then
             Me.Hide()
-            fout = True
+            wasVisible = True
         End If
 
         Dim pInsPos(2) As Double
@@ -766,21 +766,21 @@ Err_cbType_SelectedIndexChanged:
         ' Da L das Rohr am Boden umschliessen muss
         If cbType.Text = "TYPE27.9.." Then LiEMass = LiBreiteEing
 
-        Dim rv1 As Autodesk.AutoCAD.DatabaseServices.Solid3d
+        Dim partSolid As Autodesk.AutoCAD.DatabaseServices.Solid3d
         Try
-            rv1 = LiPart.CreateLipart(inm)
+            partSolid = LiPart.CreateLipart(artNo)
         Catch
-            If fout Then Me.Show()
+            If wasVisible Then Me.Show()
             Throw
         End Try
 
         ' Outside the batch export the user drags a copy to the insertion point; the picked point
         ' (drawing units) becomes the position in millimetres. Cancelling inserts nothing.
-        If Not BatchMode And rv1 IsNot Nothing Then
-            Dim jig As New DralavikPartJig(rv1.Clone, inm, Autodesk.AutoCAD.Geometry.Point3d.Origin)
+        If Not BatchMode And partSolid IsNot Nothing Then
+            Dim jig As New DralavikPartJig(partSolid.Clone, artNo, Autodesk.AutoCAD.Geometry.Point3d.Origin)
             If Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor.Drag(jig).Status <> Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
-                rv1.Dispose()
-                If fout Then Me.Show()
+                partSolid.Dispose()
+                If wasVisible Then Me.Show()
                 Exit Sub
             End If
             t.x = jig.GetPosition.X * AcadUnits2MM(db)
@@ -789,13 +789,13 @@ Err_cbType_SelectedIndexChanged:
         End If
 
         ' Nothing back means no geometry; the message is shown and db stays unchanged.
-        If (rv1 Is Nothing) Then
+        If (partSolid Is Nothing) Then
             MsgBox(My.Resources.No_geometry_elements_return_from_part_function, MsgBoxStyle.OkOnly)
         Else
-            AddEntityToModelSpace(db, rv1, t.x, t.y, t.z)
+            AddEntityToModelSpace(db, partSolid, t.x, t.y, t.z)
         End If
 
-        If fout Then Me.Show()
+        If wasVisible Then Me.Show()
 
     End Sub
 
