@@ -35,7 +35,7 @@ Public Class ExportDialog
     ''' belongs to, row 2 the image. ReDim Preserve can only grow the last dimension, hence one
     ''' column per entry.
     ''' </summary>
-    Dim ImageResourceNames(2, 0) As Object
+    Dim TypeImages(2, 0) As Object
     ''' <summary>
     ''' One column per part number of the current type: row 0 part number, rows 1 and 2 blocking
     ''' position min and max, rows 3 and 4 E min and max, rows 5 and 6 L min and max. Replaced
@@ -59,14 +59,14 @@ Public Class ExportDialog
 
         Dim i As Integer
 
-        For i = LBound(ImageResourceNames, 2) To UBound(ImageResourceNames, 2)
-            If (ImageResourceNames(0, i) = objRow.Row("TypSchluessel").ToString) Then
+        For i = LBound(TypeImages, 2) To UBound(TypeImages, 2)
+            If (TypeImages(0, i) = objRow.Row("TypSchluessel").ToString) Then
                 If cbType71_72.Visible = False Then
-                    PictureBox1.Image = ImageResourceNames(2, i)
+                    PictureBox1.Image = TypeImages(2, i)
                     Exit For
                 Else
-                    If ImageResourceNames(1, i) = cbType71_72.Checked Then
-                        PictureBox1.Image = ImageResourceNames(2, i)
+                    If TypeImages(1, i) = cbType71_72.Checked Then
+                        PictureBox1.Image = TypeImages(2, i)
                         Exit For
                     End If
                 End If
@@ -202,370 +202,370 @@ Err_cbType_SelectedIndexChanged:
             ' The array starts as (2, 0) and each block grows it by one column. Order matters
             ' because changeImage takes the first match: for TYPE11 and TYPE12 the False entry
             ' comes first, so it is shown while cbType71_72 is hidden.
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE11"
-            ImageResourceNames(1, i) = False
-            ImageResourceNames(2, i) = My.Resources.Typ11
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE11"
+            TypeImages(1, i) = False
+            TypeImages(2, i) = My.Resources.Typ11
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE11"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ11a
-            i += 1
-
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE12, 13 & 14"
-            ImageResourceNames(1, i) = False
-            ImageResourceNames(2, i) = My.Resources.Typ12
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE12, 13 & 14"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ12a
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE11"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ11a
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE16..15"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.typ161
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE12, 13 & 14"
+            TypeImages(1, i) = False
+            TypeImages(2, i) = My.Resources.Typ12
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE16..25"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.typ162
-            i += 1
-
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE20.2.."
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ20
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE20.9.."
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ20_9
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE12, 13 & 14"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ12a
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE21"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ21
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE16..15"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.typ161
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE22"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ22
-            i += 1
-
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE25"
-            ImageResourceNames(1, i) = False
-            ImageResourceNames(2, i) = My.Resources.Typ25
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE16..25"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.typ162
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE26"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ26
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE20.2.."
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ20
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE20.9.."
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ20_9
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE27.2.."
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ27
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE21"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ21
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE27.9.."
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ27_9
-            i += 1
-
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE28"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ28
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE22"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ22
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE29"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ29
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE25"
+            TypeImages(1, i) = False
+            TypeImages(2, i) = My.Resources.Typ25
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE30"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ30
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE26"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ26
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE32"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ32
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE27.2.."
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ27
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE27.9.."
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ27_9
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE33"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ33
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE28"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ28
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE35"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ35
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE29"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ29
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE36"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ36
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE30"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ30
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE37"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ37
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE32"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ32
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE39"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ39
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE33"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ33
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE40"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ40
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE35"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ35
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE41"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ41
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE36"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ36
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE42"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ42
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE42..17"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ42_17
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE37"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ37
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE43"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ43
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE39"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ39
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE44"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ44
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE44..5."
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ44_5
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE40"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ40
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE45"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ45
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE41"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ41
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE46"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ46
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE42"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ42
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE42..17"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ42_17
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE48"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ48
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE43"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ43
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE49"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ49
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE44"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ44
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE44..5."
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ44_5
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE51"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ51
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE45"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ45
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE52"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ52
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE46"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ46
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE53..19"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ53_19
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE53..29"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ53_29
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE48"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ48
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE54..19"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ54_19
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE54..29"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ54_29
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE54..39"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ54_39
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE49"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ49
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE56"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ56
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE51"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ51
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE57..11"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ57
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE57..12"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ57
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE52"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ52
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE58...[12]"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ58
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE53..19"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ53_19
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE58...[3456]"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ58
-            i += 1
-
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE60"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ60
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE53..29"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ53_29
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE61"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ61
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE54..19"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ54_19
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE54..29"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ54_29
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE54..39"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ54_39
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE62"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ62
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE56"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ56
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE63"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ63
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE57..11"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ57
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE57..12"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ57
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE64"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ64
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE58...[12]"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ58
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE58...[3456]"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ58
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE65, 66 & 67"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ65
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE60"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ60
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE73"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ73
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE61"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ61
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE74"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ74
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE62"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ62
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE75"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ75
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE63"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ63
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE76001[1234]"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.typ760
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE76..1[67]"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.typ761
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE64"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ64
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE77"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ77
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE65, 66 & 67"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ65
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE78"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ78
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE73"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ73
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE79..11"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ791
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE74"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ74
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE79..15"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ795
+
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE75"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ75
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE79..19"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ799
+
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE76001[1234]"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.typ760
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE79..3[49]"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ794
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE76..1[67]"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.typ761
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE79..37"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ797
+
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE77"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ77
+            i += 1
+
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE78"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ78
+            i += 1
+
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE79..11"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ791
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE79..15"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ795
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE79..19"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ799
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE79..3[49]"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ794
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE79..37"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ797
 
             ' Binding the data source raises cbType_SelectedIndexChanged for the first row; the
             ' flag stops the box fills it makes from starting Timer1.
