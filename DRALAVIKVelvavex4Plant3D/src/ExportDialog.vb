@@ -35,7 +35,7 @@ Public Class ExportDialog
     ''' belongs to, row 2 the image. ReDim Preserve can only grow the last dimension, hence one
     ''' column per entry.
     ''' </summary>
-    Dim ImageResourceNames(2, 0) As Object
+    Dim TypeImages(2, 0) As Object
     ''' <summary>
     ''' One column per part number of the current type: row 0 part number, rows 1 and 2 blocking
     ''' position min and max, rows 3 and 4 E min and max, rows 5 and 6 L min and max. Replaced
@@ -59,14 +59,14 @@ Public Class ExportDialog
 
         Dim i As Integer
 
-        For i = LBound(ImageResourceNames, 2) To UBound(ImageResourceNames, 2)
-            If (ImageResourceNames(0, i) = objRow.Row("TypSchluessel").ToString) Then
+        For i = LBound(TypeImages, 2) To UBound(TypeImages, 2)
+            If (TypeImages(0, i) = objRow.Row("TypSchluessel").ToString) Then
                 If cbType71_72.Visible = False Then
-                    PictureBox1.Image = ImageResourceNames(2, i)
+                    PictureBox1.Image = TypeImages(2, i)
                     Exit For
                 Else
-                    If ImageResourceNames(1, i) = cbType71_72.Checked Then
-                        PictureBox1.Image = ImageResourceNames(2, i)
+                    If TypeImages(1, i) = cbType71_72.Checked Then
+                        PictureBox1.Image = TypeImages(2, i)
                         Exit For
                     End If
                 End If
@@ -81,8 +81,8 @@ Public Class ExportDialog
         lEdimInfo.Text = ""
         lLdimInfo.Text = ""
 
-        Dim EqualDimChanging As Boolean
-        EqualDimChanging = DimChanging
+        Dim SavedDimChanging As Boolean
+        SavedDimChanging = DimChanging
         DimChanging = True ' to avoid that change in sizes will be recalculated
 
         Dim iCurrentSelectionIndex As Integer
@@ -91,7 +91,7 @@ Public Class ExportDialog
 
         ' With no selection, restore the flag and leave the controls unchanged.
         If iCurrentSelectionIndex < 0 Then
-            DimChanging = EqualDimChanging
+            DimChanging = SavedDimChanging
             Exit Sub
         End If
 
@@ -105,13 +105,13 @@ Public Class ExportDialog
         Dim objRow As DataRowView
         objRow = cbType.SelectedItem
 
-        LogAndPrint("id            " & objRow.Row("id").ToString() & Chr(13) & Chr(10) & _
-                    "TypSchluessel " & objRow.Row("TypSchluessel").ToString() & Chr(13) & Chr(10) & _
-                    "TabName       " & objRow.Row("TabName").ToString() & Chr(13) & Chr(10) & _
-                    "ManSelAllowed " & objRow.Row("ManSelAllowed").ToString() & Chr(13) & Chr(10) & _
-                    "BlockPos      " & objRow.Row("BlockPos").ToString() & Chr(13) & Chr(10) & _
-                    "Edim          " & objRow.Row("Edim").ToString() & Chr(13) & Chr(10) & _
-                    "Ldim          " & objRow.Row("Ldim").ToString() & Chr(13) & Chr(10) & _
+        LogAndPrint("id            " & objRow.Row("id").ToString() & vbCrLf & _
+                    "TypSchluessel " & objRow.Row("TypSchluessel").ToString() & vbCrLf & _
+                    "TabName       " & objRow.Row("TabName").ToString() & vbCrLf & _
+                    "ManSelAllowed " & objRow.Row("ManSelAllowed").ToString() & vbCrLf & _
+                    "BlockPos      " & objRow.Row("BlockPos").ToString() & vbCrLf & _
+                    "Edim          " & objRow.Row("Edim").ToString() & vbCrLf & _
+                    "Ldim          " & objRow.Row("Ldim").ToString() & vbCrLf & _
                     "T_71_72       " & objRow.Row("T_71_72").ToString())
 
         ' The BlockPos, Edim and Ldim columns of the type row decide which input groups are shown.
@@ -176,11 +176,11 @@ Public Class ExportDialog
         ' An empty list makes this throw, which lands in the error handler below.
         cbArtNo.SelectedIndex = 0
 
-        DimChanging = EqualDimChanging
+        DimChanging = SavedDimChanging
 
         Exit Sub
 Err_cbType_SelectedIndexChanged:
-        DimChanging = EqualDimChanging
+        DimChanging = SavedDimChanging
         MsgBox(My.Resources.Error_during_filling_the_combobox_for_part_numbers, vbCritical)
 
     End Sub
@@ -202,370 +202,370 @@ Err_cbType_SelectedIndexChanged:
             ' The array starts as (2, 0) and each block grows it by one column. Order matters
             ' because changeImage takes the first match: for TYPE11 and TYPE12 the False entry
             ' comes first, so it is shown while cbType71_72 is hidden.
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE11"
-            ImageResourceNames(1, i) = False
-            ImageResourceNames(2, i) = My.Resources.Typ11
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE11"
+            TypeImages(1, i) = False
+            TypeImages(2, i) = My.Resources.Typ11
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE11"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ11a
-            i += 1
-
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE12, 13 & 14"
-            ImageResourceNames(1, i) = False
-            ImageResourceNames(2, i) = My.Resources.Typ12
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE12, 13 & 14"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ12a
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE11"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ11a
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE16..15"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.typ161
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE12, 13 & 14"
+            TypeImages(1, i) = False
+            TypeImages(2, i) = My.Resources.Typ12
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE16..25"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.typ162
-            i += 1
-
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE20.2.."
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ20
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE20.9.."
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ20_9
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE12, 13 & 14"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ12a
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE21"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ21
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE16..15"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.typ161
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE22"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ22
-            i += 1
-
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE25"
-            ImageResourceNames(1, i) = False
-            ImageResourceNames(2, i) = My.Resources.Typ25
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE16..25"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.typ162
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE26"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ26
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE20.2.."
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ20
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE20.9.."
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ20_9
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE27.2.."
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ27
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE21"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ21
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE27.9.."
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ27_9
-            i += 1
-
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE28"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ28
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE22"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ22
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE29"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ29
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE25"
+            TypeImages(1, i) = False
+            TypeImages(2, i) = My.Resources.Typ25
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE30"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ30
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE26"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ26
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE32"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ32
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE27.2.."
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ27
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE27.9.."
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ27_9
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE33"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ33
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE28"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ28
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE35"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ35
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE29"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ29
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE36"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ36
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE30"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ30
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE37"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ37
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE32"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ32
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE39"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ39
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE33"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ33
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE40"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ40
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE35"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ35
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE41"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ41
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE36"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ36
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE42"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ42
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE42..17"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ42_17
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE37"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ37
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE43"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ43
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE39"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ39
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE44"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ44
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE44..5."
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ44_5
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE40"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ40
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE45"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ45
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE41"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ41
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE46"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ46
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE42"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ42
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE42..17"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ42_17
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE48"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ48
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE43"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ43
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE49"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ49
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE44"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ44
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE44..5."
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ44_5
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE51"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ51
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE45"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ45
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE52"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ52
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE46"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ46
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE53..19"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ53_19
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE53..29"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ53_29
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE48"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ48
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE54..19"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ54_19
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE54..29"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ54_29
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE54..39"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ54_39
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE49"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ49
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE56"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ56
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE51"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ51
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE57..11"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ57
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE57..12"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ57
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE52"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ52
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE58...[12]"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ58
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE53..19"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ53_19
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE58...[3456]"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ58
-            i += 1
-
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE60"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ60
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE53..29"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ53_29
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE61"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ61
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE54..19"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ54_19
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE54..29"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ54_29
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE54..39"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ54_39
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE62"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ62
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE56"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ56
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE63"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ63
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE57..11"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ57
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE57..12"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ57
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE64"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ64
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE58...[12]"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ58
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE58...[3456]"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ58
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE65, 66 & 67"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ65
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE60"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ60
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE73"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ73
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE61"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ61
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE74"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ74
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE62"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ62
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE75"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ75
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE63"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ63
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE76001[1234]"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.typ760
-            i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE76..1[67]"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.typ761
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE64"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ64
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE77"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ77
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE65, 66 & 67"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ65
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE78"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ78
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE73"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ73
             i += 1
 
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE79..11"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ791
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE74"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ74
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE79..15"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ795
+
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE75"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ75
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE79..19"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ799
+
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE76001[1234]"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.typ760
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE79..3[49]"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ794
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE76..1[67]"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.typ761
             i += 1
-            ReDim Preserve ImageResourceNames(2, i)
-            ImageResourceNames(0, i) = "TYPE79..37"
-            ImageResourceNames(1, i) = True
-            ImageResourceNames(2, i) = My.Resources.Typ797
+
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE77"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ77
+            i += 1
+
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE78"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ78
+            i += 1
+
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE79..11"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ791
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE79..15"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ795
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE79..19"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ799
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE79..3[49]"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ794
+            i += 1
+            ReDim Preserve TypeImages(2, i)
+            TypeImages(0, i) = "TYPE79..37"
+            TypeImages(1, i) = True
+            TypeImages(2, i) = My.Resources.Typ797
 
             ' Binding the data source raises cbType_SelectedIndexChanged for the first row; the
             ' flag stops the box fills it makes from starting Timer1.
@@ -679,10 +679,10 @@ Err_cbType_SelectedIndexChanged:
     ''' adding anything when a required input is missing or the part number is not in the list.
     ''' </summary>
     Private Sub btnInsertPart_Click(ByVal db As Database)
-        Dim inm As String
+        Dim artNo As String
         Dim dm(3, 3) As Double
 
-        Dim fout As Boolean
+        Dim wasVisible As Boolean
         Dim t As Vector
 
         ' damit bei beliebigen Artikeln die Werte abgefragt werden
@@ -730,12 +730,12 @@ Err_cbType_SelectedIndexChanged:
             Exit Sub
         End If
 
-        inm = cbArtNo.Text
+        artNo = cbArtNo.Text
 
         ' The dialog is hidden during creation and shown again only if it was visible before.
         If Me.Visible Then
             Me.Hide()
-            fout = True
+            wasVisible = True
         End If
 
         Dim pInsPos(2) As Double
@@ -743,15 +743,13 @@ Err_cbType_SelectedIndexChanged:
         pInsPos(1) = 0
         pInsPos(2) = 0
 
-        Dim pl As Object
-        pl = pInsPos
         t.x = 0
         t.y = 0
         t.z = 0
 
-        t.x = pl(0)
-        t.y = pl(1)
-        t.z = pl(2)
+        t.x = pInsPos(0)
+        t.y = pInsPos(1)
+        t.z = pInsPos(2)
 
 
         Dim eDIM1 As Double
@@ -768,21 +766,21 @@ Err_cbType_SelectedIndexChanged:
         ' Da L das Rohr am Boden umschliessen muss
         If cbType.Text = "TYPE27.9.." Then LiEMass = LiBreiteEing
 
-        Dim rv1 As Autodesk.AutoCAD.DatabaseServices.Solid3d
+        Dim partSolid As Autodesk.AutoCAD.DatabaseServices.Solid3d
         Try
-            rv1 = LiPart.CreateLipart(inm)
+            partSolid = LiPart.CreateLipart(artNo)
         Catch
-            If fout Then Me.Show()
+            If wasVisible Then Me.Show()
             Throw
         End Try
 
         ' Outside the batch export the user drags a copy to the insertion point; the picked point
         ' (drawing units) becomes the position in millimetres. Cancelling inserts nothing.
-        If Not BatchMode And rv1 IsNot Nothing Then
-            Dim jig As New DralavikPartJig(rv1.Clone, inm, Autodesk.AutoCAD.Geometry.Point3d.Origin)
+        If Not BatchMode And partSolid IsNot Nothing Then
+            Dim jig As New DralavikPartJig(partSolid.Clone, artNo, Autodesk.AutoCAD.Geometry.Point3d.Origin)
             If Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor.Drag(jig).Status <> Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
-                rv1.Dispose()
-                If fout Then Me.Show()
+                partSolid.Dispose()
+                If wasVisible Then Me.Show()
                 Exit Sub
             End If
             t.x = jig.GetPosition.X * AcadUnits2MM(db)
@@ -791,13 +789,13 @@ Err_cbType_SelectedIndexChanged:
         End If
 
         ' Nothing back means no geometry; the message is shown and db stays unchanged.
-        If (rv1 Is Nothing) Then
+        If (partSolid Is Nothing) Then
             MsgBox(My.Resources.No_geometry_elements_return_from_part_function, MsgBoxStyle.OkOnly)
         Else
-            AddEntityToModelSpace(db, rv1, t.x, t.y, t.z)
+            AddEntityToModelSpace(db, partSolid, t.x, t.y, t.z)
         End If
 
-        If fout Then Me.Show()
+        If wasVisible Then Me.Show()
 
     End Sub
 
@@ -876,13 +874,13 @@ Err_cbType_SelectedIndexChanged:
                         cbType.SelectedIndex = iType
                         objRow = cbType.SelectedItem
 
-                        LogAndPrint("id            " & objRow.Row("id").ToString() & Chr(13) & Chr(10) & _
-                                    "TypSchluessel " & objRow.Row("TypSchluessel").ToString() & Chr(13) & Chr(10) & _
-                                    "TabName       " & objRow.Row("TabName").ToString() & Chr(13) & Chr(10) & _
-                                    "ManSelAllowed " & objRow.Row("ManSelAllowed").ToString() & Chr(13) & Chr(10) & _
-                                    "BlockPos      " & objRow.Row("BlockPos").ToString() & Chr(13) & Chr(10) & _
-                                    "Edim          " & objRow.Row("Edim").ToString() & Chr(13) & Chr(10) & _
-                                    "Ldim          " & objRow.Row("Ldim").ToString() & Chr(13) & Chr(10) & _
+                        LogAndPrint("id            " & objRow.Row("id").ToString() & vbCrLf & _
+                                    "TypSchluessel " & objRow.Row("TypSchluessel").ToString() & vbCrLf & _
+                                    "TabName       " & objRow.Row("TabName").ToString() & vbCrLf & _
+                                    "ManSelAllowed " & objRow.Row("ManSelAllowed").ToString() & vbCrLf & _
+                                    "BlockPos      " & objRow.Row("BlockPos").ToString() & vbCrLf & _
+                                    "Edim          " & objRow.Row("Edim").ToString() & vbCrLf & _
+                                    "Ldim          " & objRow.Row("Ldim").ToString() & vbCrLf & _
                                     "T_71_72       " & objRow.Row("T_71_72").ToString())
 
                         ' A type with an L dimension gets three variants, min, midpoint and max;
@@ -1014,10 +1012,6 @@ Err_cbType_SelectedIndexChanged:
                                                         strBuffer = strBuffer & "_" & "E" & tbEdim.Text
                                                     End If
 
-                                                    Dim bdpt(2) As Double
-                                                    bdpt(0) = 0.0
-                                                    bdpt(1) = 0.0
-                                                    bdpt(2) = 0.0
                                                     ' A font height of 0 is replaced by 25 before the
                                                     ' drawing is saved.
                                                     If My.VelvavexAcadPlugInSettings.HangermarkFontHeight = 0 Then My.VelvavexAcadPlugInSettings.HangermarkFontHeight = 25
@@ -1038,22 +1032,13 @@ Err_cbType_SelectedIndexChanged:
                                                     ' is still saved.
                                                     Try
 
-                                                        Dim bpt(2) As Double
-                                                        bpt(0) = -1.0
-                                                        bpt(1) = -1.0
-                                                        bpt(2) = 1.0
-
                                                         Dim acAcadDoc As Autodesk.AutoCAD.Interop.AcadDocument
 
                                                         acAcadDoc = MyDoc.GetAcadDocument
 
-                                                        Dim acadApp As Autodesk.AutoCAD.Interop.AcadApplication
-                                                        acadApp = Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication
-                                                        Dim strCmd As String
                                                         ' Switches the new document to the south-west
                                                         ' isometric view before saving.
-                                                        strCmd = "_-view _swiso "
-                                                        acAcadDoc.SendCommand(strCmd)
+                                                        acAcadDoc.SendCommand("_-view _swiso ")
                                                     Catch ex As Exception
                                                         LogAndPrint(ex)
                                                         LogAndPrint(">>>>>>>>>>>>> Change view error : " & cbArtNo.Text & vbCr & Err.Number & " : " & Err.Description & " <<<<<<<<<<<<<<<<<<<<<<<<<")
