@@ -189,7 +189,7 @@ Public Class VelvavexAcadPlugInSettings
             writer.IndentChar = ControlChars.Tab
 
             ' serialize
-            x.Serialize(writer, myxx.m_UserConfig)
+            x.Serialize(writer, LoadedConfig.m_UserConfig)
             writer.Close()
 
         Catch ex As Exception
@@ -250,7 +250,7 @@ Public Class VelvavexAcadPlugInSettings
                     ' With no resolver, DTD or external entity references in the file are not fetched.
                     reader.XmlResolver = Nothing
                     ' Use the Deserialize method to restore the object's state.
-                    myxx.m_GlobalConfig = CType(x.Deserialize(reader), ClsVelvavex4AcadGlobalXmlConfig)
+                    LoadedConfig.m_GlobalConfig = CType(x.Deserialize(reader), ClsVelvavex4AcadGlobalXmlConfig)
                     reader.Close()
                 End Using
 
@@ -260,7 +260,7 @@ Public Class VelvavexAcadPlugInSettings
             End Try
         Else
             Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(My.Resources.CommonConfigurationFileDoesnTExistUsingDef)
-            myxx.m_GlobalConfig = New ClsVelvavex4AcadGlobalXmlConfig
+            LoadedConfig.m_GlobalConfig = New ClsVelvavex4AcadGlobalXmlConfig
         End If
     End Sub
 
@@ -274,7 +274,7 @@ Public Class VelvavexAcadPlugInSettings
                     Dim reader As New XmlTextReader(fs)
                     reader.XmlResolver = Nothing
                     ' Use the Deserialize method to restore the object's state.
-                    myxx.m_UserConfig = CType(x.Deserialize(reader), ClsVelvavex4AcadUserXmlConfig)
+                    LoadedConfig.m_UserConfig = CType(x.Deserialize(reader), ClsVelvavex4AcadUserXmlConfig)
                     reader.Close()
                 End Using
 
@@ -286,13 +286,13 @@ Public Class VelvavexAcadPlugInSettings
             ' A missing file needs an active document to print this message. The defaults are then
             ' written out so the file exists on the next start.
             Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(My.Resources.UserConfigurationFileDoesnTExistUsingDefau)
-            myxx.m_UserConfig = New ClsVelvavex4AcadUserXmlConfig
+            LoadedConfig.m_UserConfig = New ClsVelvavex4AcadUserXmlConfig
             saveUserSettings()
         End If
     End Sub
 
     ''' <summary>
-    ''' Must run before any shared property below is used, since they all read through myxx. Global
+    ''' Must run before any shared property below is used, since they all read through LoadedConfig. Global
     ''' settings load before user settings, but neither load depends on the other here.
     ''' </summary>
     Public Shared Sub Initialize()
@@ -307,19 +307,19 @@ Public Class VelvavexAcadPlugInSettings
     ''' </summary>
     Public Shared Property ChangeToModelSpace() As Boolean
         Get
-            Return myxx.m_UserConfig.ChangeToModelSpace
+            Return LoadedConfig.m_UserConfig.ChangeToModelSpace
         End Get
         Set(ByVal value As Boolean)
-            myxx.m_UserConfig.ChangeToModelSpace = value
+            LoadedConfig.m_UserConfig.ChangeToModelSpace = value
         End Set
     End Property
 
     Public Shared Property CurrL3Dpath() As String
         Get
-            Return myxx.m_UserConfig.CurrL3Dpath
+            Return LoadedConfig.m_UserConfig.CurrL3Dpath
         End Get
         Set(ByVal value As String)
-            myxx.m_UserConfig.CurrL3Dpath = value
+            LoadedConfig.m_UserConfig.CurrL3Dpath = value
         End Set
     End Property
 
@@ -329,106 +329,106 @@ Public Class VelvavexAcadPlugInSettings
             ' folder, with every "..\" removed. Example: an assembly in C:\P\App.bundle\Contents
             ' and "..\Data\db.sqlite" give C:\P\App.bundle\Data\db.sqlite. "..\..\x" still goes up
             ' only one level.
-            Return If(myxx.m_GlobalConfig.DatabaseName.Contains("..\"), Path.Combine(IO.Directory.GetParent(AssemblyDirectory).FullName, myxx.m_GlobalConfig.DatabaseName.Replace("..\", "")), myxx.m_GlobalConfig.DatabaseName)
+            Return If(LoadedConfig.m_GlobalConfig.DatabaseName.Contains("..\"), Path.Combine(IO.Directory.GetParent(AssemblyDirectory).FullName, LoadedConfig.m_GlobalConfig.DatabaseName.Replace("..\", "")), LoadedConfig.m_GlobalConfig.DatabaseName)
         End Get
     End Property
 
     Public Shared Property ExportPath() As String
         Get
-            Return myxx.m_UserConfig.ExportPath
+            Return LoadedConfig.m_UserConfig.ExportPath
         End Get
         Set(ByVal value As String)
-            myxx.m_UserConfig.ExportPath = value
+            LoadedConfig.m_UserConfig.ExportPath = value
         End Set
     End Property
 
     Public Shared Property HangermarkFontHeight() As Integer
         Get
-            Return myxx.m_UserConfig.HangermarkFontHeight
+            Return LoadedConfig.m_UserConfig.HangermarkFontHeight
         End Get
         Set(ByVal value As Integer)
-            myxx.m_UserConfig.HangermarkFontHeight = value
+            LoadedConfig.m_UserConfig.HangermarkFontHeight = value
         End Set
     End Property
 
     Public Shared Property HangermarkVisible() As Boolean
         Get
-            Return myxx.m_UserConfig.HangermarkVisible
+            Return LoadedConfig.m_UserConfig.HangermarkVisible
         End Get
         Set(ByVal value As Boolean)
-            myxx.m_UserConfig.HangermarkVisible = value
+            LoadedConfig.m_UserConfig.HangermarkVisible = value
         End Set
     End Property
 
     Public Shared Property Layer_Hangermark() As String
         Get
-            Return myxx.m_UserConfig.Layer_Hangermark
+            Return LoadedConfig.m_UserConfig.Layer_Hangermark
         End Get
         Set(ByVal value As String)
-            myxx.m_UserConfig.Layer_Hangermark = value
+            LoadedConfig.m_UserConfig.Layer_Hangermark = value
         End Set
     End Property
 
     Public Shared Property Layer_Support() As String
         Get
-            Return myxx.m_UserConfig.Layer_Support
+            Return LoadedConfig.m_UserConfig.Layer_Support
         End Get
         Set(ByVal value As String)
-            myxx.m_UserConfig.Layer_Support = value
+            LoadedConfig.m_UserConfig.Layer_Support = value
         End Set
     End Property
 
     Public Shared Property LoggingEnabled() As Boolean
         Get
-            Return myxx.m_UserConfig.LoggingEnabled
+            Return LoadedConfig.m_UserConfig.LoggingEnabled
         End Get
         Set(ByVal value As Boolean)
-            myxx.m_UserConfig.LoggingEnabled = value
+            LoadedConfig.m_UserConfig.LoggingEnabled = value
         End Set
     End Property
 
     Public Shared Property PartAsBlock() As Boolean
         Get
-            Return myxx.m_UserConfig.PartAsBlock
+            Return LoadedConfig.m_UserConfig.PartAsBlock
         End Get
         Set(ByVal value As Boolean)
-            myxx.m_UserConfig.PartAsBlock = value
+            LoadedConfig.m_UserConfig.PartAsBlock = value
         End Set
     End Property
 
     Public Shared Property Show_Hangermark() As Boolean
         Get
-            Return myxx.m_UserConfig.Show_Hangermark
+            Return LoadedConfig.m_UserConfig.Show_Hangermark
         End Get
         Set(ByVal value As Boolean)
-            myxx.m_UserConfig.Show_Hangermark = value
+            LoadedConfig.m_UserConfig.Show_Hangermark = value
         End Set
     End Property
 
     Public Shared Property SkipOverrideDialog() As Boolean
         Get
-            Return myxx.m_UserConfig.SkipOverrideDialog
+            Return LoadedConfig.m_UserConfig.SkipOverrideDialog
         End Get
         Set(ByVal value As Boolean)
-            myxx.m_UserConfig.SkipOverrideDialog = value
+            LoadedConfig.m_UserConfig.SkipOverrideDialog = value
         End Set
     End Property
 
     Public Shared Property UseGroup() As Boolean
         Get
-            Return myxx.m_UserConfig.UseGroup
+            Return LoadedConfig.m_UserConfig.UseGroup
         End Get
         Set(ByVal value As Boolean)
-            myxx.m_UserConfig.UseGroup = value
+            LoadedConfig.m_UserConfig.UseGroup = value
         End Set
     End Property
 
     Public Shared Property ZoomToSupport() As Boolean
         Get
-            Return myxx.m_UserConfig.ZoomToSupport
+            Return LoadedConfig.m_UserConfig.ZoomToSupport
         End Get
         Set(ByVal value As Boolean)
-            myxx.m_UserConfig.ZoomToSupport = value
+            LoadedConfig.m_UserConfig.ZoomToSupport = value
         End Set
     End Property
 
