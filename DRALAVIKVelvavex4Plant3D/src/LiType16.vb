@@ -11,7 +11,7 @@ Module LiType16
         ' The back lies on y = 0 with width h along X. Legs of depth B point towards -Y, with leg
         ' thickness t1 and back thickness t2, and the profile is extruded by l along Z. For h=100,
         ' B=50, t1=t2=10, the opening is 80 wide and 40 deep.
-        Dim mPosVektor(9) As TypeDefs.Vector : Dim mUsoli As Solid3d
+        Dim mPosVektor(9) As TypeDefs.Vector
 
         '###############
         '''# Definition Rahmen
@@ -34,10 +34,7 @@ Module LiType16
         mPosVektor(7).x = mPosVektor(0).x
         mPosVektor(8) = mPosVektor(0)
         mPosVektor(8).z = l
-        mUsoli = PlaSurProj(8, mPosVektor, mPosVektor(8).z - mPosVektor(0).z)
-
-        Uprofile = mUsoli
-        mUsoli = Nothing
+        Uprofile = PlaSurProj(8, mPosVektor, mPosVektor(8).z - mPosVektor(0).z)
     End Function
 
     Public Function Li16(ByVal strLiArtikel As String) As Autodesk.AutoCAD.DatabaseServices.Solid3d

@@ -3,7 +3,6 @@ Module LiType36
     Public Function Li_3L(ByVal strLiArtikel As String) As Autodesk.AutoCAD.DatabaseServices.Solid3d
 
         Dim P(8) As Vector
-        Dim TemplAssy36 As Autodesk.AutoCAD.DatabaseServices.Solid3d = Nothing
         Dim typeData As TYPE3L = DimDataDb.LiDB_GetType3L(strLiArtikel)
 
         ' Manual insertion resets the rotation and reads the pipe diameter from the article.
@@ -46,8 +45,7 @@ Module LiType36
         P(7).y = P(1).y
         P(7).z = P(0).z
 
-        TemplAssy36 = Draw3Dobjects.PlaSurProj(8, P, -typeData.N)
-        Li_3L = TemplAssy36
+        Li_3L = Draw3Dobjects.PlaSurProj(8, P, -typeData.N)
     End Function
     Public Function Li36(ByVal strLiArtikel As String) As Autodesk.AutoCAD.DatabaseServices.Solid3d
 
