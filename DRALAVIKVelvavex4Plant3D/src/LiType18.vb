@@ -150,7 +150,7 @@ Module LiType18
     ' Umrechnung von Radianten in Degree
     Function Degree(ByVal rad As Double) As Double
         ' 0.424 rad gives 24.3 degrees.
-        Degree = rad * (180 / System.Math.PI)
+        Degree = rad * _180overPi
     End Function
 
 End Module
