@@ -189,9 +189,9 @@ Module LiType12
             mPosVektor(1).z = mPosVektor(1).z - mLi.y - 2 * mLi.s
             For i = 0 To mAnzahlKetten - 1
                 ' This offset is applied along X.
-                Dim ydummy As Double = (((mAnzahlKetten + 1) Mod 2) * mKettenAbstand / 2) - Int(mAnzahlKetten / 2) * mKettenAbstand + i * mKettenAbstand
+                Dim xOffset As Double = (((mAnzahlKetten + 1) Mod 2) * mKettenAbstand / 2) - Int(mAnzahlKetten / 2) * mKettenAbstand + i * mKettenAbstand
                 mSoli = PlaZyl(mPosVektor(0), mPosVektor(1), mLi.D2)
-                MoveObject(mSoli, ydummy, 0, 0)
+                MoveObject(mSoli, xOffset, 0, 0)
                 If mSoli2 Is Nothing Then
                     mSoli2 = mSoli
                 Else
