@@ -6,7 +6,7 @@ Module LiType34
         Dim TemplAssyMir As Autodesk.AutoCAD.DatabaseServices.Solid3d
         Dim iZylCount As Integer = -1
         Dim SolidHelp1 As Autodesk.AutoCAD.DatabaseServices.Solid3d = Nothing
-        Dim Solid3Help As Autodesk.AutoCAD.DatabaseServices.Solid3d = Nothing
+        Dim SolidHelp3 As Autodesk.AutoCAD.DatabaseServices.Solid3d = Nothing
         Dim SolidHelp2 As Autodesk.AutoCAD.DatabaseServices.Solid3d = Nothing
         Dim SolidHelp4 As Autodesk.AutoCAD.DatabaseServices.Solid3d = Nothing
 
@@ -48,12 +48,12 @@ Module LiType34
         P(0).z = -typeData.Er + typeData.B / 2 - typeData.D / 2
         P(1) = P(0)
         P(1).x = P(0).x - typeData.K
-        Solid3Help = Draw3Dobjects.PlaZyl(P(0), P(1), typeData.d2)
-        ' A clone is united so Solid3Help itself can be rotated by 180° for the opposite bore.
-        SolidHelp1.BooleanOperation(Autodesk.AutoCAD.DatabaseServices.BooleanOperationType.BoolUnite, Solid3Help.Clone)
-        TransformObjFuncs.RotateObjectAboutZ(Solid3Help, Math.PI)
-        SolidHelp1.BooleanOperation(Autodesk.AutoCAD.DatabaseServices.BooleanOperationType.BoolUnite, Solid3Help)
-        Solid3Help.Dispose()
+        SolidHelp3 = Draw3Dobjects.PlaZyl(P(0), P(1), typeData.d2)
+        ' A clone is united so SolidHelp3 itself can be rotated by 180° for the opposite bore.
+        SolidHelp1.BooleanOperation(Autodesk.AutoCAD.DatabaseServices.BooleanOperationType.BoolUnite, SolidHelp3.Clone)
+        TransformObjFuncs.RotateObjectAboutZ(SolidHelp3, Math.PI)
+        SolidHelp1.BooleanOperation(Autodesk.AutoCAD.DatabaseServices.BooleanOperationType.BoolUnite, SolidHelp3)
+        SolidHelp3.Dispose()
         TransformObjFuncs.MoveObject(SolidHelp1, 0, LiBreiteEing / 2, 0)
 
         TemplAssy = SolidHelp1
