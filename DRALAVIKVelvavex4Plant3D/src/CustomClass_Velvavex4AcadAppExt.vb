@@ -166,7 +166,7 @@ Public MustInherit Class CustomClass_Velvavex4AcadAppExt
         MsgBox(exp.ToString(), Exclamation, My.Resources.ErrorDuringPlugInInitialization)
         acApp.DocumentManager.MdiActiveDocument.Editor.WriteMessage(vbCrLf & exp.ToString & vbCrLf)
       Else
-        MsgBox(exp.Message, Exclamation, My.Resources.ErrorDuringPlugInInitialization1)
+        MsgBox(exp.Message, Exclamation, My.Resources.ErrorDuringPlugInInitialization)
         acApp.DocumentManager.MdiActiveDocument.Editor.WriteMessage(vbCrLf & exp.Message & vbCrLf)
       End If
       acApp.DocumentManager.MdiActiveDocument.Editor.WriteMessage(vbCrLf & My.Resources.ErrorDuringPlugInInitialization2 & vbCrLf)

@@ -77,7 +77,7 @@ Partial Public MustInherit Class CustomPart3DdataDB
           ' command's Using block is still open.
           Throw New EPart3DdataDB(
             String.Format(
-              My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX33,
+              My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3,
               System.Reflection.MethodInfo.GetCurrentMethod().Name,
               strArtNo,
               vbNewLine,
@@ -137,7 +137,7 @@ Partial Public MustInherit Class CustomPart3DdataDB
           ' the four format arguments must keep the same order.
           Throw New EPart3DdataDB(
             String.Format(
-              My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX34,
+              My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3,
               System.Reflection.MethodInfo.GetCurrentMethod().Name,
               strArtNo,
               vbNewLine,
@@ -195,7 +195,7 @@ Partial Public MustInherit Class CustomPart3DdataDB
           LiDB_GetType21 = Nothing
           Throw New EPart3DdataDB(
             String.Format(
-              My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX35,
+              My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3,
               System.Reflection.MethodInfo.GetCurrentMethod().Name,
               strArtNo,
               vbNewLine,
@@ -254,7 +254,7 @@ Partial Public MustInherit Class CustomPart3DdataDB
           LiDB_GetType22 = Nothing
           Throw New EPart3DdataDB(
             String.Format(
-              My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX36,
+              My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3,
               System.Reflection.MethodInfo.GetCurrentMethod().Name,
               strArtNo,
               vbNewLine,
@@ -308,7 +308,7 @@ Partial Public MustInherit Class CustomPart3DdataDB
           LiDB_GetType25 = Nothing
           Throw New EPart3DdataDB(
            String.Format(
-             My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX37,
+             My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3,
              System.Reflection.MethodInfo.GetCurrentMethod().Name,
              strArtNo,
              vbNewLine,
@@ -364,7 +364,7 @@ Partial Public MustInherit Class CustomPart3DdataDB
           LiDB_GetType26 = Nothing
           Throw New EPart3DdataDB(
             String.Format(
-              My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX39,
+              My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3,
               System.Reflection.MethodInfo.GetCurrentMethod().Name,
               strArtNo,
               vbNewLine,
@@ -425,7 +425,7 @@ Partial Public MustInherit Class CustomPart3DdataDB
           LiDB_GetType27_2 = Nothing
           Throw New EPart3DdataDB(
             String.Format(
-              My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX310,
+              My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3,
               System.Reflection.MethodInfo.GetCurrentMethod().Name,
               strArtNo,
               vbNewLine,
@@ -481,7 +481,7 @@ Partial Public MustInherit Class CustomPart3DdataDB
           LiDB_GetType27_9 = Nothing
           Throw New EPart3DdataDB(
             String.Format(
-              My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX311,
+              My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3,
               System.Reflection.MethodInfo.GetCurrentMethod().Name,
               strArtNo,
               vbNewLine,
@@ -538,7 +538,7 @@ Partial Public MustInherit Class CustomPart3DdataDB
           LiDB_GetType28 = Nothing
           Throw New EPart3DdataDB(
             String.Format(
-              My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX312,
+              My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3,
               System.Reflection.MethodInfo.GetCurrentMethod().Name,
               strArtNo,
               vbNewLine,

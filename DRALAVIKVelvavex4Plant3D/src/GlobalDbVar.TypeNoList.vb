@@ -288,7 +288,7 @@ Partial Module GlobalDbVar
                     Dim strCurrentMethod As String = System.Reflection.MethodBase.GetCurrentMethod().Name
                     ' The throw stays inside the Using blocks, so cmd is still alive and its
                     ' CommandText can go into the message.
-                    Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX38, strCurrentMethod, strArtNo, vbCrLf, cmd.CommandText))
+                    Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, strCurrentMethod, strArtNo, vbCrLf, cmd.CommandText))
                 End Using
             End Using
 
@@ -331,7 +331,7 @@ Partial Module GlobalDbVar
                     Dim strCurrentMethod As String = System.Reflection.MethodBase.GetCurrentMethod().Name
                     ' Raised when the article number matched no row, with the SQL text for
                     ' tracing.
-                    Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX38, strCurrentMethod, strArtNo, vbCrLf, cmd.CommandText))
+                    Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, strCurrentMethod, strArtNo, vbCrLf, cmd.CommandText))
                 End Using
             End Using
         End Function
@@ -369,7 +369,7 @@ Partial Module GlobalDbVar
 
                     ' part not found in datatable or SQL string returned no rows
                     Dim strCurrentMethod As String = System.Reflection.MethodBase.GetCurrentMethod().Name
-                    Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX38, strCurrentMethod, strArtNo, vbCrLf, cmd.CommandText))
+                    Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, strCurrentMethod, strArtNo, vbCrLf, cmd.CommandText))
                 End Using
             End Using
         End Function
@@ -423,7 +423,7 @@ Partial Module GlobalDbVar
                     Dim strCurrentMethod As String = System.Reflection.MethodBase.GetCurrentMethod().Name
                     ' Raised when the article number matched no row, with the SQL text for
                     ' tracing.
-                    Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX38, strCurrentMethod, strArtNo, vbCrLf, cmd.CommandText))
+                    Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, strCurrentMethod, strArtNo, vbCrLf, cmd.CommandText))
                 End Using
             End Using
         End Function

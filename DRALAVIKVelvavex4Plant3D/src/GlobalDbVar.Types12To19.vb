@@ -206,7 +206,7 @@ Partial Module GlobalDbVar
                     Else
                         ' Same four format arguments as the other lookups, with a different
                         ' resource string.
-                        Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX31, System.Reflection.MethodInfo.GetCurrentMethod.Name, strArtNo, vbNewLine, cmd.CommandText))
+                        Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, System.Reflection.MethodInfo.GetCurrentMethod.Name, strArtNo, vbNewLine, cmd.CommandText))
                     End If
                 End Using
             End Using
@@ -282,7 +282,7 @@ Partial Module GlobalDbVar
                         TYPE16_25_.z = dr("z")
                         Return TYPE16_25_
                     Else
-                        Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX32, System.Reflection.MethodInfo.GetCurrentMethod.Name, strArtNo, vbNewLine, cmd.CommandText))
+                        Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, System.Reflection.MethodInfo.GetCurrentMethod.Name, strArtNo, vbNewLine, cmd.CommandText))
                     End If
                 End Using
             End Using
@@ -350,7 +350,7 @@ Partial Module GlobalDbVar
                     Else
                         ' LiDB_GetType18, LiDB_GetType19 and LiDB_GetType19_G share this message
                         ' resource.
-                        Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX38, System.Reflection.MethodInfo.GetCurrentMethod.Name, strArtNo, vbNewLine, cmd.CommandText))
+                        Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, System.Reflection.MethodInfo.GetCurrentMethod.Name, strArtNo, vbNewLine, cmd.CommandText))
                     End If
                 End Using
             End Using
@@ -415,7 +415,7 @@ Partial Module GlobalDbVar
                         End If
                         Return TYPE19_
                     Else
-                        Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX38, System.Reflection.MethodInfo.GetCurrentMethod.Name, strArtNo, vbNewLine, cmd.CommandText))
+                        Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, System.Reflection.MethodInfo.GetCurrentMethod.Name, strArtNo, vbNewLine, cmd.CommandText))
                     End If
                 End Using
             End Using
@@ -470,7 +470,7 @@ Partial Module GlobalDbVar
                         TYPE19_G_.SW = dr("SW")
                         Return TYPE19_G_
                     Else
-                        Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX38, System.Reflection.MethodInfo.GetCurrentMethod.Name, strArtNo, vbNewLine, cmd.CommandText))
+                        Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, System.Reflection.MethodInfo.GetCurrentMethod.Name, strArtNo, vbNewLine, cmd.CommandText))
                     End If
                 End Using
             End Using

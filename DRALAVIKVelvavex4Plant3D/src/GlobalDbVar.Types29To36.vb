@@ -73,7 +73,7 @@ Partial Module GlobalDbVar
                             ' query found nothing. The reader and command are still disposed when
                             ' this throws, since both sit in Using blocks.
                             Throw New EPart3DdataDB( _
-                                String.Format(My.Resources.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX313, _
+                                String.Format(My.Resources.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, _
                                               System.Reflection.MethodBase.GetCurrentMethod().Name, _
                                               strArtNo, vbNewLine, ldcm.CommandText))
                         End If
@@ -119,7 +119,7 @@ Partial Module GlobalDbVar
                         Else
                             LiDB_GetType29_9 = Nothing
                             Throw New EPart3DdataDB( _
-                                String.Format(My.Resources.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX314, _
+                                String.Format(My.Resources.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, _
                                               System.Reflection.MethodBase.GetCurrentMethod().Name, _
                                               strArtNo, vbNewLine, ldcm.CommandText))
                         End If
@@ -222,7 +222,7 @@ Partial Module GlobalDbVar
                         Else
                             LiDB_GetType32 = Nothing
                             Throw New EPart3DdataDB( _
-                                String.Format(My.Resources.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX315, _
+                                String.Format(My.Resources.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, _
                                               System.Reflection.MethodBase.GetCurrentMethod().Name, _
                                               strArtNo, vbNewLine, ldcm.CommandText))
                         End If
@@ -267,7 +267,7 @@ Partial Module GlobalDbVar
                         Else
                             LiDB_GetType33 = Nothing
                             Throw New EPart3DdataDB( _
-                                String.Format(My.Resources.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX316, _
+                                String.Format(My.Resources.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, _
                                               System.Reflection.MethodBase.GetCurrentMethod().Name, _
                                               strArtNo, vbNewLine, ldcm.CommandText))
                         End If
@@ -401,7 +401,7 @@ Partial Module GlobalDbVar
                         Else
                             LiDB_GetType35 = Nothing
                             Throw New EPart3DdataDB( _
-                                String.Format(My.Resources.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX317, _
+                                String.Format(My.Resources.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, _
                                               System.Reflection.MethodBase.GetCurrentMethod().Name, _
                                               strArtNo, vbNewLine, ldcm.CommandText))
                         End If
@@ -457,7 +457,7 @@ Partial Module GlobalDbVar
                         Else
                             LiDB_GetType36 = Nothing
                             Throw New EPart3DdataDB( _
-                                String.Format(My.Resources.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX318, _
+                                String.Format(My.Resources.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, _
                                               System.Reflection.MethodBase.GetCurrentMethod().Name, _
                                               strArtNo, vbNewLine, ldcm.CommandText))
                         End If

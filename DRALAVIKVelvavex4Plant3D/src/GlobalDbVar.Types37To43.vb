@@ -70,7 +70,7 @@ Partial Module GlobalDbVar
                ' still exists. The reader and then the command are disposed as the exception
                ' leaves. The four arguments are the method name (for example "LiDB_GetType37"),
                ' the article number, a line break and the SQL text.
-               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX319, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
+               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
             End If
          End Using
       End Using
@@ -109,7 +109,7 @@ Partial Module GlobalDbVar
                End With
                Return templ_Type39
             Else
-               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX320, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
+               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
             End If
          End Using
       End Using
@@ -146,7 +146,7 @@ Partial Module GlobalDbVar
                End With
                Return templ_Type40
             Else
-               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX321, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
+               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
             End If
          End Using
       End Using
@@ -186,7 +186,7 @@ Partial Module GlobalDbVar
                End With
                Return templ_Type41_1
             Else
-               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX322, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
+               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
             End If
          End Using
       End Using
@@ -233,7 +233,7 @@ Partial Module GlobalDbVar
                End With
                Return templ_Type41_3
             Else
-               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX323, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
+               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
             End If
          End Using
       End Using
@@ -273,7 +273,7 @@ Partial Module GlobalDbVar
                End With
                Return templ_Type42
             Else
-               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX324, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
+               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
             End If
          End Using
       End Using
@@ -312,7 +312,7 @@ Partial Module GlobalDbVar
             Else
                ' This formats the same message resource as LiDB_GetType42, so only the method name
                ' in argument 0 tells the two failures apart.
-               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX324, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
+               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
             End If
          End Using
       End Using
@@ -352,7 +352,7 @@ Partial Module GlobalDbVar
                End With
                Return templ_Type42_17
             Else
-               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX325, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
+               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
             End If
          End Using
       End Using
@@ -396,7 +396,7 @@ Partial Module GlobalDbVar
                End With
                Return templ_Type43
             Else
-               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX326, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
+               Throw New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, Reflection.MethodBase.GetCurrentMethod.Name, strArtNo, vbNewLine, dbCmd.CommandText))
             End If
          End Using
       End Using

@@ -61,7 +61,7 @@ Partial Module GlobalDbVar
                         ' line break and the SQL text, so the failing query can be read from
                         ' the error. Both Using blocks still dispose the reader and the
                         ' command when this throws.
-                        Throw (New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX327, MethodBase.GetCurrentMethod().Name, strArtNo, vbNewLine, dbCommand.CommandText)))
+                        Throw (New EPart3DdataDB(String.Format(My.Resources.FunctionX0PartX1NotFoundInDataTableX2SQLX3, MethodBase.GetCurrentMethod().Name, strArtNo, vbNewLine, dbCommand.CommandText)))
                     End If
                 End Using
             End Using

@@ -40,7 +40,7 @@ Public Class LiJig_ConPointTopCenter
         m_Min_Z = Min_Z * m_scaleFactor_MM2AcadUnits
         m_Max_Z = Max_Z * m_scaleFactor_MM2AcadUnits
 
-        m_JigMessage = My.Resources.SelectTheBuildingConnectionPointOrientatio1
+        m_JigMessage = My.Resources.SelectTheBuildingConnectionPointOrientatio
         jigOpt = New JigPromptPointOptions(vbCrLf & m_JigMessage)
         jigOpt.UserInputControls = UserInputControls.Accept3dCoordinates
         jigOpt.Keywords.Add("X")

@@ -66,7 +66,7 @@ Public Class LiJig_ConPointTopCenter_Conf5
         m_Min_Z = Min_Z * m_scaleFactor_MM2AcadUnits
         m_Max_Z = Max_Z * m_scaleFactor_MM2AcadUnits
 
-        m_JigMessage = My.Resources.SelectTheBuildingConnectionPointOrientatio2
+        m_JigMessage = My.Resources.SelectTheBuildingConnectionPointOrientatio
         ' prepare prompt options structures with prompt message and key words
         jigOpt = New Autodesk.AutoCAD.EditorInput.JigPromptPointOptions(vbCrLf & m_JigMessage)
         ' With 3D coordinates accepted, the picked Z is used as entered rather than projected,
@@ -558,7 +558,7 @@ Public Class LiJig_ConPoint2_Conf4
         If ConfigNo = 4 Then
             m_JigMessage = My.Resources.SelectSecondBuildingConnectionPoint
         Else
-            m_JigMessage = My.Resources.SelectTrapezePoint1
+            m_JigMessage = My.Resources.SelectTrapezePoint
         End If
 
         ' prepare prompt options structures with prompt message and key words

@@ -40,9 +40,9 @@ Public Class LiJig_TrapezeEdgePoint_Conf5
 
         ' Configuration 4 uses a different prompt text. The pick logic is the same.
         If ConfigNo = 4 Then
-            m_JigMessage = My.Resources.Resources.SelectFirstBuildingConnectionPointOrientat2
+            m_JigMessage = My.Resources.Resources.SelectFirstBuildingConnectionPointOrientat
         Else
-            m_JigMessage = My.Resources.Resources.SelectTrapezePoint2
+            m_JigMessage = My.Resources.Resources.SelectTrapezePoint
         End If
 
         jigOpt = New JigPromptPointOptions()

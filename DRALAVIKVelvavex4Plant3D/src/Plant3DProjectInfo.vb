@@ -85,7 +85,7 @@ Public Class Plant3DProjectInfo
       CurrentDwgBelongsToCurrentProject = False
     End Try
 
-    Dim strMessage As String = My.Resources.Velvavex4Plant3DTheCurrentDwgFilesIsnTPartOfT1
+    Dim strMessage As String = My.Resources.Velvavex4Plant3DTheCurrentDwgFileIsnTPartOfTh
 
     If CurrentDwgBelongsToCurrentProject Then
       strMessage = My.Resources.Velvavex4Plant3DTheCurrentDwgFileBelongsToThe

@@ -204,11 +204,6 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property ErrorDuringPlugInInitialization1() As String
-            Get
-                Return ResourceManager.GetString("ErrorDuringPlugInInitialization1", resourceCulture)
-            End Get
-        End Property
 
         Friend ReadOnly Property ErrorDuringPlugInInitialization2() As String
             Get
@@ -282,167 +277,32 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX31() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX31", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX310() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX310", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX311() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX311", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX312() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX312", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX313() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX313", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX314() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX314", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX315() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX315", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX316() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX316", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX317() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX317", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX318() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX318", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX319() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX319", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX32() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX32", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX320() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX320", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX321() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX321", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX322() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX322", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX323() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX323", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX324() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX324", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX325() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX325", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX326() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX326", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX327() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX327", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX33() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX33", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX34() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX34", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX35() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX35", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX36() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX36", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX37() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX37", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX38() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX38", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property FunctionX0PartX1NotFoundInDataTableX2SQLX39() As String
-            Get
-                Return ResourceManager.GetString("FunctionX0PartX1NotFoundInDataTableX2SQLX39", resourceCulture)
-            End Get
-        End Property
 
         Friend ReadOnly Property FunctionX0RohrIdX1NotDefined() As String
             Get
@@ -570,11 +430,6 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property SelectFirstBuildingConnectionPointOrientat2() As String
-            Get
-                Return ResourceManager.GetString("SelectFirstBuildingConnectionPointOrientat2", resourceCulture)
-            End Get
-        End Property
 
         Friend ReadOnly Property SelectSecondBuildingConnectionPoint() As String
             Get
@@ -588,17 +443,7 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property SelectTheBuildingConnectionPointOrientatio1() As String
-            Get
-                Return ResourceManager.GetString("SelectTheBuildingConnectionPointOrientatio1", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property SelectTheBuildingConnectionPointOrientatio2() As String
-            Get
-                Return ResourceManager.GetString("SelectTheBuildingConnectionPointOrientatio2", resourceCulture)
-            End Get
-        End Property
 
         Friend ReadOnly Property SelectThePipeCenterPointOrientationOfClamp() As String
             Get
@@ -612,17 +457,7 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property SelectTrapezePoint1() As String
-            Get
-                Return ResourceManager.GetString("SelectTrapezePoint1", resourceCulture)
-            End Get
-        End Property
 
-        Friend ReadOnly Property SelectTrapezePoint2() As String
-            Get
-                Return ResourceManager.GetString("SelectTrapezePoint2", resourceCulture)
-            End Get
-        End Property
 
         Friend ReadOnly Property SomeBlocksWithNameX0WillNotBeDeleted() As String
             Get
@@ -1118,11 +953,6 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property Velvavex4Plant3DTheCurrentDwgFilesIsnTPartOfT1() As String
-            Get
-                Return ResourceManager.GetString("Velvavex4Plant3DTheCurrentDwgFilesIsnTPartOfT1", resourceCulture)
-            End Get
-        End Property
 
         Friend ReadOnly Property VELVAVEXPlugInForAutoCADERRORX0() As String
             Get
