@@ -111,7 +111,7 @@ Module LiType56
         'Schelle (innen) an Position oberen Punkt von Rohr bewegen:
         MoveObject(New3DSolid_2, 0, 0, LiEMass)
 
-        New3DSolid.BooleanOperation(0, New3DSolid_2)           'Body vereinigen
+        New3DSolid.BooleanOperation(BooleanOperationType.BoolUnite, New3DSolid_2)           'Body vereinigen
         New3DSolid_2.Dispose()
 
         'Positionierung des Körpers durch Drehung um die Drehachse X
@@ -120,7 +120,7 @@ Module LiType56
         MoveObject(New3DSolid_3, 0, 0, LiEMass)
 
         'S Körper vereinigen
-        New3DSolid.BooleanOperation(0, New3DSolid_3)
+        New3DSolid.BooleanOperation(BooleanOperationType.BoolUnite, New3DSolid_3)
         New3DSolid_3.Dispose()
 
         'S Stahl erstellen
@@ -143,7 +143,7 @@ Module LiType56
                     ' The height is the z difference of points 4 and 0, so its direction follows
                     ' posneg(a); the loops give 8 lugs of 30 by 30, s thick.
                     New3DSolid_2 = PlaSurProj(4, LiObj, LiObj(4).z - LiObj(0).z)
-                    New3DSolid.BooleanOperation(0, New3DSolid_2)
+                    New3DSolid.BooleanOperation(BooleanOperationType.BoolUnite, New3DSolid_2)
                     New3DSolid_2.Dispose()
                 Next a
 
@@ -161,7 +161,7 @@ Module LiType56
                 New3DSolid_2 = PlaZyl(LiObj(0), LiObj(1), 10)
 
                 'S Körper vereinigen
-                New3DSolid.BooleanOperation(0, New3DSolid_2)
+                New3DSolid.BooleanOperation(BooleanOperationType.BoolUnite, New3DSolid_2)
                 New3DSolid_2.Dispose()
             Next k
         Next i
@@ -191,7 +191,7 @@ Module LiType56
             LiObj(8).x = LiObj(8).x + typ56.c + 20
 
             New3DSolid_2 = PlaSurProj(8, LiObj, LiObj(8).x - LiObj(0).x)
-            New3DSolid.BooleanOperation(0, New3DSolid_2)
+            New3DSolid.BooleanOperation(BooleanOperationType.BoolUnite, New3DSolid_2)
             New3DSolid_2.Dispose()
         Else
             ' Needs B <= d. B=50, d=200, s=10 gives cosines of about 0.968 and 0.989, so the legs
@@ -223,7 +223,7 @@ Module LiType56
             New3DSolid_2 = PlaSurProj(8, LiObj, LiObj(8).x - LiObj(0).x)
 
             'S Körper vereinigen
-            New3DSolid.BooleanOperation(0, New3DSolid_2)
+            New3DSolid.BooleanOperation(BooleanOperationType.BoolUnite, New3DSolid_2)
             New3DSolid_2.Dispose()
         End If
 

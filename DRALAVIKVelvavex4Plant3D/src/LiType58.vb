@@ -62,7 +62,7 @@ Module LiType58
         ' Rod from the plate top to the pipe bottom, Math.Abs(LiEMass)-LiRohrDM/2-t long:
         ' LiEMass=300, LiRohrDM=200, t=15 gives 185.
         LiQ = PlaZyl(LiObj(0), LiObj(1), typ58_12.Dxs)
-        New3DSolid.BooleanOperation(0, LiQ)
+        New3DSolid.BooleanOperation(BooleanOperationType.BoolUnite, LiQ)
         LiQ.Dispose()
         Li_58_12 = New3DSolid
     End Function
@@ -106,7 +106,7 @@ Module LiType58
 
         LiQ = PlaZyl(LiObj(0), LiObj(1), typ58_3456.Dxs)
         'S Körper vereinigen
-        New3DSolid.BooleanOperation(0, LiQ)
+        New3DSolid.BooleanOperation(BooleanOperationType.BoolUnite, LiQ)
 
         LiQ.Dispose()
         Li_58_3456 = New3DSolid

@@ -51,7 +51,7 @@ Module LiType61
             LiObj(1).y = posneg((LiZ)) * (typ61.F / 2)
 
             Platte_2 = PlaZyl(LiObj(0), LiObj(1), typ61.k)
-            Platte.BooleanOperation(0, Platte_2)
+            Platte.BooleanOperation(BooleanOperationType.BoolUnite, Platte_2)
             Platte_2.Dispose()
 
             LiObj(0).x = -typ61.L1 / 2
@@ -71,7 +71,7 @@ Module LiType61
             Platte_2 = PlaSurProj(4, LiObj, LiObj(4).y - LiObj(0).y)
 
             ' Körper vereinigen
-            Platte.BooleanOperation(0, Platte_2)
+            Platte.BooleanOperation(BooleanOperationType.BoolUnite, Platte_2)
             Platte_2.Dispose()
         Next LiZ
 
@@ -84,7 +84,7 @@ Module LiType61
 
         Platte_2 = PlaZyl(LiObj(0), LiObj(1), typ61.D1)
 
-        Platte.BooleanOperation(0, Platte_2)
+        Platte.BooleanOperation(BooleanOperationType.BoolUnite, Platte_2)
         Platte_2.Dispose()
 
         ' Li60 sets these to 2 and F.
