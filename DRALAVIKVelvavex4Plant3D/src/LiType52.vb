@@ -75,7 +75,7 @@ Module LiType52
 
         ' Each cone's axial length is half the diameter step times tan 70°, so its flank runs 20°
         ' off the axis. E.g. d = 30 and D2 = 20 give 5 × 2.747 ≈ 13.74.
-        Dim rad_x As Double = 0.5 * (TYP.d - TYP.D2) * System.Math.Tan(70 / 360 * 2 * System.Math.PI)
+        Dim rad_x As Double = 0.5 * (TYP.d - TYP.D2) * System.Math.Tan(70 * Piover180)
         ' What remains of l after two stubs and two cones gives 5 + rad_x + lTemp + rad_x + 5 = l.
         ' This needs l > 2*rad_x + 10. E.g. l = 200 with the numbers above gives about 162.5.
         Dim lTemp As Double = (TYP.l - 2 * rad_x - 10)

@@ -89,7 +89,7 @@ Module LiType71 'Traversenschuhe
                 Punkt.y = -Type71Dims.a1 / 2
                 Punkt.z = 0
                 OneHole = Draw3Dobjects.PlaSurProj(4, Eck, Eck(4).z - Eck(0).z)
-                TransformObjFuncs.RotateObjectAboutZ(OneHole, j * 180 * 0.017453292519943295) 'AUSGERICHTET in Hausebene
+                TransformObjFuncs.RotateObjectAboutZ(OneHole, j * 180 * Piover180) 'AUSGERICHTET in Hausebene
                 TransformObjFuncs.MoveObject(OneHole, Punkt.x, (1 - j * 2) * Punkt.y, Punkt.z)  'LIEGEND
 
                 ' The first piece seeds the union. Later pieces are merged in and disposed.
@@ -106,7 +106,7 @@ Module LiType71 'Traversenschuhe
                 ' The upper part sits on top of the lower plate, which is t thick.
                 Punkt.z = Type71Dims.t
                 OneHole = Draw3Dobjects.PlaSurProj(8, Ecko, Ecko(8).z - Ecko(0).z)
-                TransformObjFuncs.RotateObjectAboutZ(OneHole, j * 180 * 0.017453292519943295) 'AUSGERICHTET in Hausebene
+                TransformObjFuncs.RotateObjectAboutZ(OneHole, j * 180 * Piover180) 'AUSGERICHTET in Hausebene
                 TransformObjFuncs.MoveObject(OneHole, Punkt.x, (1 - j * 2) * Punkt.y, Punkt.z) 'LIEGEND
 
                 BoltSolid.BooleanOperation(Autodesk.AutoCAD.DatabaseServices.BooleanOperationType.BoolUnite, OneHole)
