@@ -423,10 +423,10 @@ Module LiType49
                 solTmp2_1.TransformBy(matTmp)
             End If
 
-            solTmp.BooleanOperation(BooleanOperationType.BoolUnite, CType(solUbolt, Solid3d))
-            solTmp.BooleanOperation(BooleanOperationType.BoolUnite, CType(solTmp3, Solid3d))
-            solTmp.BooleanOperation(BooleanOperationType.BoolUnite, CType(solTmp2, Solid3d))
-            solTmp.BooleanOperation(BooleanOperationType.BoolUnite, CType(solTmp2_1, Solid3d))
+            solTmp.BooleanOperation(BooleanOperationType.BoolUnite, solUbolt)
+            solTmp.BooleanOperation(BooleanOperationType.BoolUnite, solTmp3)
+            solTmp.BooleanOperation(BooleanOperationType.BoolUnite, solTmp2)
+            solTmp.BooleanOperation(BooleanOperationType.BoolUnite, solTmp2_1)
             solUbolt.Dispose()
             solTmp3.Dispose()
             solTmp2.Dispose()
