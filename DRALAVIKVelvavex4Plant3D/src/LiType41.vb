@@ -25,7 +25,6 @@ Module LiType41
         Dim eLiFace(5) As Entity
         Dim eSchnittp(2) As Double
         Dim iteFa As Integer, iteFaMax As Integer = 6 'Flaechendefinition
-        Dim sPartTmp As Solid3d = Nothing
         '
         Dim lityp41_1 As TYPE41_1 = GlobalDbVar.DimDataDb.LiDB_GetType41_1(strLiArtikel)
         '
@@ -66,8 +65,7 @@ Module LiType41
         Dim alpha1 As Double = Asin((eTa(5).z - eTa(10).z) / lityp41_1.r)
         eLiFace(5) = Draw2dFuncs.CreateArc(eTa(10), lityp41_1.r, alpha1, PI - alpha1, "Y")
         '
-        sPartTmp = Draw3Dobjects.PlaSurProjFromFaceDef(eLiFace, lityp41_1.t, "XZ")
-        Li41_1 = sPartTmp
+        Li41_1 = Draw3Dobjects.PlaSurProjFromFaceDef(eLiFace, lityp41_1.t, "XZ")
         '
     End Function
     '

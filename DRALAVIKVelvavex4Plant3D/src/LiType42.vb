@@ -9,7 +9,6 @@ Module LiType42
     '------Li__IP Isolierzwischenplatte-------------------------
     Public Function Li__IP(ByVal strLiArtikel As String) As Solid3d
         Dim eTa(2) As Vector
-        Dim sPartTmp As Solid3d = Nothing, sPartNew As Solid3d = Nothing
         '
         Dim litypIP As TYPE__IP = GlobalDbVar.DimDataDb.LiDB_GetType__IP(strLiArtikel)
         '
@@ -21,10 +20,7 @@ Module LiType42
         eTa(0).x = -litypIP.b / 2 : eTa(0).y = 0 : eTa(0).z = 0
         eTa(1).x = -eTa(0).x : eTa(1).y = eTa(0).y : eTa(1).z = eTa(0).z
         '
-        sPartTmp = Draw3Dobjects.PlaZyl(eTa(0), eTa(1), GlobalVars.LiRohrDM)
-        '
-        sPartNew = sPartTmp
-        Li__IP = sPartNew
+        Li__IP = Draw3Dobjects.PlaZyl(eTa(0), eTa(1), GlobalVars.LiRohrDM)
         '
     End Function
 #End Region
@@ -49,7 +45,6 @@ Module LiType42
 #Region "Li42_00 Langlochschiene-Flansch Freistehend-Schiene offen-nach oben"
     Public Function Li_42_00(ByVal strLiArtikel As String) As Solid3d
         Dim eTa(2) As Vector
-        Dim sPartTmp As Solid3d = Nothing, sPartNew As Solid3d = Nothing
         '
         Dim litype4200 As TYPE4200 = GlobalDbVar.DimDataDb.LiDB_GetType4200(strLiArtikel)
         '
@@ -63,10 +58,7 @@ Module LiType42
         eTa(0).x = -litype4200.b / 2 : eTa(0).y = 0 : eTa(0).z = 0
         eTa(1).x = -eTa(0).x : eTa(1).y = eTa(0).y : eTa(1).z = eTa(0).z
         '
-        sPartTmp = Draw3Dobjects.PlaZyl(eTa(0), eTa(1), GlobalVars.LiRohrDM)
-        '
-        sPartNew = sPartTmp
-        Li_42_00 = sPartNew
+        Li_42_00 = Draw3Dobjects.PlaZyl(eTa(0), eTa(1), GlobalVars.LiRohrDM)
         '
     End Function
 #End Region

@@ -13,7 +13,7 @@ Module LiType43
         Dim hKarton As Autodesk.AutoCAD.DatabaseServices.Solid3d = Nothing
         Dim hQuader As Autodesk.AutoCAD.DatabaseServices.Solid3d = Nothing
 
-        Dim alpha, beta, epsilon, B As Double
+        Dim alpha, beta, epsilon As Double
         Dim gamma, delta, gammad1 As Double
 
         ReDim testmass(2)
@@ -94,9 +94,7 @@ Module LiType43
         ecken(1).z = myLI.c
         polygon(7) = Draw2dFuncs.CreateLine(ecken(0), ecken(1), "X")
 
-        B = myLI.B
-
-        hKarton = Draw3Dobjects.PlaSurProjFromFaceDef(polygon, B, "YZ")
+        hKarton = Draw3Dobjects.PlaSurProjFromFaceDef(polygon, myLI.B, "YZ")
 
         ' A 180° turn about Z moves the copy to the +y side. It also negates x, so the half must
         ' be centred on x = 0.

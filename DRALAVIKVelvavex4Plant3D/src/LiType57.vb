@@ -27,15 +27,12 @@ Module LiType57
     '*****Rohrhalter aus Flachstahl:
     Function Li_57_11(ByVal strLiArtikel As String) As Solid3d
         Dim LiObj(15) As Vector
-        Dim Li_57 As Solid3d
-        Dim LiRohrDMversion As Double
         Dim typ57_11 As TYPE57_11
 
         If insertPartManual = True Then
             LiRohrDM = DimDataDb.GetLiRohrDMFromClampNo(strLiArtikel)
         End If
-        LiRohrDMversion = LiRohrDM
-        typ57_11 = DimDataDb.LiDB_GetType57_11(strLiArtikel, LiRohrDMversion)
+        typ57_11 = DimDataDb.LiDB_GetType57_11(strLiArtikel, LiRohrDM)
 
         If insertPartManual = True Then
             LiEMass = typ57_11.e
@@ -64,15 +61,12 @@ Module LiType57
         LiObj(8) = LiObj(0)
         LiObj(8).x += typ57_11.a
 
-        Li_57 = PlaSurProj(8, LiObj, LiObj(8).x - LiObj(0).x)
-        Li_57_11 = Li_57
+        Li_57_11 = PlaSurProj(8, LiObj, LiObj(8).x - LiObj(0).x)
     End Function
 
     '*****Li_57_12 rohrhalter aus flachstahl***************
     Function Li_57_12(ByVal strLiArtikel As String) As Solid3d
         Dim LiObj(15) As Vector
-        Dim Li_57 As Solid3d
-        Dim LiRohrDMversion As Double
         Dim LiBg As Double
         Dim LiDelta As Double
         Dim Z_pos As Double
@@ -82,8 +76,7 @@ Module LiType57
         If insertPartManual = True Then
             LiRohrDM = DimDataDb.GetLiRohrDMFromClampNo(strLiArtikel)
         End If
-        LiRohrDMversion = LiRohrDM
-        typ57_12 = DimDataDb.LiDB_GetType57_12(strLiArtikel, LiRohrDMversion)
+        typ57_12 = DimDataDb.LiDB_GetType57_12(strLiArtikel, LiRohrDM)
 
         If insertPartManual = True Then
             LiEMass = typ57_12.e
@@ -117,8 +110,6 @@ Module LiType57
         LiObj(7).z = 0
         LiObj(8) = LiObj(0)
         LiObj(8).x += typ57_12.a
-        Li_57 = PlaSurProj(8, LiObj, LiObj(8).x - LiObj(0).x)
-
-        Li_57_12 = Li_57
+        Li_57_12 = PlaSurProj(8, LiObj, LiObj(8).x - LiObj(0).x)
     End Function
 End Module

@@ -20,7 +20,6 @@ Module LiType60
         Dim Platte As Solid3d = Nothing
         Dim Platte_2 As Solid3d = Nothing
         Dim pntL() As Entity
-        Dim PlaZ As Double
         Dim typ60 As TYPE60
 
         typ60 = DimDataDb.LiDB_GetType60(strLiArtikel)
@@ -71,10 +70,8 @@ Module LiType60
         LiObj(1) = LiObj(0)
         LiObj(1).x = typ60.F
 
-        PlaZ = LiObj(1).x - LiObj(0).x
-
         ' Extruded F along X.
-        Platte_2 = PlaSurProjFromFaceDef(pntL, PlaZ, "XZ")
+        Platte_2 = PlaSurProjFromFaceDef(pntL, LiObj(1).x - LiObj(0).x, "XZ")
 
         Platte.BooleanOperation(BooleanOperationType.BoolUnite, Platte_2)
         Platte_2.Dispose()

@@ -6,15 +6,12 @@ Module LiType71 'Traversenschuhe
     Dim EdimTyp71 As Double
 
     Public Function Li71m(ByVal strLiArtikel As String) As Autodesk.AutoCAD.DatabaseServices.Solid3d
-        Dim TraversensoldModel As Autodesk.AutoCAD.DatabaseServices.Solid3d
         'mit Modelraumeinfügung wenn mZeroisTuio = true und Offset um e
 
-        TraversensoldModel = Li71(strLiArtikel)
+        Li71m = Li71(strLiArtikel)
         ' This must follow the Li71 call, because that call sets EdimTyp71 from the catalogue
         ' record.
         mZoffset = EdimTyp71
-
-        Li71m = TraversensoldModel
 
     End Function
 
