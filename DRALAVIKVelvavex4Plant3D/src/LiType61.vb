@@ -19,7 +19,7 @@ Module LiType61
         Dim LiObj(15) As Vector
         Dim Platte As Solid3d = Nothing
         Dim Platte_2 As Solid3d = Nothing
-        Dim LiMyGlobalZ As Double
+        Dim PlateDropZ As Double
         Dim LiZ As Integer
         Dim typ61 As TYPE61
 
@@ -41,7 +41,7 @@ Module LiType61
 
         ' Needs L1 <= k, else NaN. k=40, L1=20: Asin gives pi/6 and the result is about 17.32, how
         ' far below LiEMass the plates stop.
-        LiMyGlobalZ = ((typ61.k / 2) * Math.Cos(Math.Asin(typ61.L1 / typ61.k)))
+        PlateDropZ = ((typ61.k / 2) * Math.Cos(Math.Asin(typ61.L1 / typ61.k)))
         For LiZ = 0 To 1
             LiObj(0).x = 0
             LiObj(0).y = posneg(LiZ) * typ61.a / 2
@@ -60,7 +60,7 @@ Module LiType61
             LiObj(0).z = -typ61.x + typ61.c
 
             LiObj(1) = LiObj(0)
-            LiObj(1).z = LiEMass - LiMyGlobalZ
+            LiObj(1).z = LiEMass - PlateDropZ
             LiObj(2) = LiObj(1)
             LiObj(2).x += typ61.L1
             LiObj(3) = LiObj(2)

@@ -21,14 +21,14 @@ Module LiType71 'Traversenschuhe
         Dim Punkt As TypeDefs.Vector 'für Löcher 
         Dim Eck(0 To 4) As TypeDefs.Vector
         Dim Ecko(0 To 8) As TypeDefs.Vector
-        Dim BoltSolid As Autodesk.AutoCAD.DatabaseServices.Solid3d
+        Dim ShoeSolid As Autodesk.AutoCAD.DatabaseServices.Solid3d
         Dim i, j, n As Integer
-        Dim OneHole As Autodesk.AutoCAD.DatabaseServices.Solid3d
+        Dim OnePiece As Autodesk.AutoCAD.DatabaseServices.Solid3d
 
         Dim Type71Dims As TypeStructs.TYPE71
 
-        BoltSolid = Nothing
-        OneHole = Nothing
+        ShoeSolid = Nothing
+        OnePiece = Nothing
 
 
         Type71Dims = GlobalDbVar.DimDataDb.LiDB_GetType71(strLiArtikel)
@@ -85,16 +85,16 @@ Module LiType71 'Traversenschuhe
                 Punkt.x = 0
                 Punkt.y = -Type71Dims.a1 / 2
                 Punkt.z = 0
-                OneHole = Draw3Dobjects.PlaSurProj(4, Eck, Eck(4).z - Eck(0).z)
-                TransformObjFuncs.RotateObjectAboutZ(OneHole, j * 180 * Piover180) 'AUSGERICHTET in Hausebene
-                TransformObjFuncs.MoveObject(OneHole, Punkt.x, (1 - j * 2) * Punkt.y, Punkt.z)  'LIEGEND
+                OnePiece = Draw3Dobjects.PlaSurProj(4, Eck, Eck(4).z - Eck(0).z)
+                TransformObjFuncs.RotateObjectAboutZ(OnePiece, j * 180 * Piover180) 'AUSGERICHTET in Hausebene
+                TransformObjFuncs.MoveObject(OnePiece, Punkt.x, (1 - j * 2) * Punkt.y, Punkt.z)  'LIEGEND
 
                 ' The first piece seeds the union. Later pieces are merged in and disposed.
-                If BoltSolid Is Nothing Then
-                    BoltSolid = OneHole
+                If ShoeSolid Is Nothing Then
+                    ShoeSolid = OnePiece
                 Else
-                    BoltSolid.BooleanOperation(Autodesk.AutoCAD.DatabaseServices.BooleanOperationType.BoolUnite, OneHole)
-                    OneHole.Dispose()
+                    ShoeSolid.BooleanOperation(Autodesk.AutoCAD.DatabaseServices.BooleanOperationType.BoolUnite, OnePiece)
+                    OnePiece.Dispose()
                 End If
 
                 'OT
@@ -102,12 +102,12 @@ Module LiType71 'Traversenschuhe
                 Punkt.y = -Type71Dims.a / 2
                 ' The upper part sits on top of the lower plate, which is t thick.
                 Punkt.z = Type71Dims.t
-                OneHole = Draw3Dobjects.PlaSurProj(8, Ecko, Ecko(8).z - Ecko(0).z)
-                TransformObjFuncs.RotateObjectAboutZ(OneHole, j * 180 * Piover180) 'AUSGERICHTET in Hausebene
-                TransformObjFuncs.MoveObject(OneHole, Punkt.x, (1 - j * 2) * Punkt.y, Punkt.z) 'LIEGEND
+                OnePiece = Draw3Dobjects.PlaSurProj(8, Ecko, Ecko(8).z - Ecko(0).z)
+                TransformObjFuncs.RotateObjectAboutZ(OnePiece, j * 180 * Piover180) 'AUSGERICHTET in Hausebene
+                TransformObjFuncs.MoveObject(OnePiece, Punkt.x, (1 - j * 2) * Punkt.y, Punkt.z) 'LIEGEND
 
-                BoltSolid.BooleanOperation(Autodesk.AutoCAD.DatabaseServices.BooleanOperationType.BoolUnite, OneHole)
-                OneHole.Dispose()
+                ShoeSolid.BooleanOperation(Autodesk.AutoCAD.DatabaseServices.BooleanOperationType.BoolUnite, OnePiece)
+                OnePiece.Dispose()
 
             Next
 
@@ -115,9 +115,9 @@ Module LiType71 'Traversenschuhe
 
 
         ' XData für "DRALAVIK"-Teile hinzufügen 
-        xDataFuncs.AddXdataToLISEGApart(BoltSolid, strLiArtikel)
+        xDataFuncs.AddXdataToLISEGApart(ShoeSolid, strLiArtikel)
 
-        Li71 = BoltSolid
+        Li71 = ShoeSolid
 
     End Function
 

@@ -19,7 +19,7 @@ Module LiType76 ' Anschweissstuecke
         Dim Eck(0 To 15) As TypeDefs.Vector
         Dim Type76Dims0 As TypeStructs.TYPE760
         Dim Durchmesser As Integer
-        Dim ByRef_Bauteilbreite As Double
+        Dim Bauteilbreite As Double
         Dim LoryKV1 As Autodesk.AutoCAD.DatabaseServices.Solid3d
         Dim LoryKV2 As Autodesk.AutoCAD.DatabaseServices.Solid3d
         Dim LoryKV3 As Autodesk.AutoCAD.DatabaseServices.Solid3d
@@ -45,10 +45,10 @@ Module LiType76 ' Anschweissstuecke
         End If
 
         ' The overall width adds c on each side. For example, cx=100 and c=15 give 130.
-        ByRef_Bauteilbreite = cx + 2 * Type76Dims0.c
+        Bauteilbreite = cx + 2 * Type76Dims0.c
 
         ' Ansatzstück A
-        Eck(0).x = -ByRef_Bauteilbreite / 2 : Eck(0).y = -Durchmesser / 2 - Type76Dims0.a2 : Eck(0).z = 0
+        Eck(0).x = -Bauteilbreite / 2 : Eck(0).y = -Durchmesser / 2 - Type76Dims0.a2 : Eck(0).z = 0
         ' This six-point L profile in yz has leg a2 outside the pipe radius, height a1 and
         ' thickness s. It is extruded along x over the full width.
         Eck(1) = Eck(0)
@@ -120,7 +120,7 @@ Module LiType76 ' Anschweissstuecke
 
         Dim Eck(0 To 15) As TypeDefs.Vector
         Dim Type76Dims1 As TypeStructs.TYPE761
-        Dim ByRef_Bauteilbreite As Double
+        Dim Bauteilbreite As Double
         Dim Maxl1 As Double
         Dim GebogenesLaschenEnde As Autodesk.AutoCAD.DatabaseServices.Solid3d
         Dim LoryPV As Autodesk.AutoCAD.DatabaseServices.Solid3d
@@ -137,9 +137,9 @@ Module LiType76 ' Anschweissstuecke
         End If
 
         ' The width here always comes from LiBreiteEing, whether or not insertion is manual.
-        ByRef_Bauteilbreite = LiBreiteEing
+        Bauteilbreite = LiBreiteEing
         ' Teil 1: eine Ansatzplatte
-        Eck(0).x = -Type76Dims1.e : Eck(0).y = -ByRef_Bauteilbreite / 2 - Type76Dims1.c - Maxl1 : Eck(0).z = -Type76Dims1.a
+        Eck(0).x = -Type76Dims1.e : Eck(0).y = -Bauteilbreite / 2 - Type76Dims1.c - Maxl1 : Eck(0).z = -Type76Dims1.a
         ' This L profile in xz has leg a and thickness s. It starts Maxl1 + c beyond half the
         ' width and is extruded along y.
         Eck(1) = Eck(0)
@@ -153,18 +153,18 @@ Module LiType76 ' Anschweissstuecke
         Eck(5) = Eck(4)
         Eck(5).z = Eck(0).z
         Eck(6) = Eck(0)
-        Eck(6).y = Eck(6).y + ByRef_Bauteilbreite / 2 + Type76Dims1.c
+        Eck(6).y = Eck(6).y + Bauteilbreite / 2 + Type76Dims1.c
         ' For example, with width 100 and c=10: Maxl1=30 gives an extrusion of 2*(50+10) = 120,
         ' while Maxl1=80 gives 50+10+80+10 = 150.
-        If Maxl1 < ByRef_Bauteilbreite / 2 Then
-            Eck(6).y = Eck(6).y + ByRef_Bauteilbreite / 2 + Type76Dims1.c 'Abstand von Bmin/2 zu B/2
+        If Maxl1 < Bauteilbreite / 2 Then
+            Eck(6).y = Eck(6).y + Bauteilbreite / 2 + Type76Dims1.c 'Abstand von Bmin/2 zu B/2
         Else
             Eck(6).y = Eck(6).y + Maxl1 + Type76Dims1.c
         End If
         LoryKV = Draw3Dobjects.PlaSurProj(6, Eck, Eck(6).y - Eck(0).y)
 
         ' Teil 2: Ansatzstück
-        Eck(0).x = -Type76Dims1.e + Type76Dims1.a / 2 - Type76Dims1.k5 / 2 : Eck(0).y = -ByRef_Bauteilbreite / 2 - Maxl1 - Type76Dims1.k2 - 5 : Eck(0).z = 0
+        Eck(0).x = -Type76Dims1.e + Type76Dims1.a / 2 - Type76Dims1.k5 / 2 : Eck(0).y = -Bauteilbreite / 2 - Maxl1 - Type76Dims1.k2 - 5 : Eck(0).z = 0
         ' The lug profile in yz is k2 long and k4 high and starts k2 + 5 outside -width/2 - Maxl1.
         ' It is extruded k5 along x, centred on the plate leg.
         Eck(1) = Eck(0)
@@ -185,7 +185,7 @@ Module LiType76 ' Anschweissstuecke
         GebogenesLaschenEnde = LoryPV.Clone()
         TransformObjFuncs.RotateObjectAboutZ(GebogenesLaschenEnde, System.Math.PI)
         Eck(0).x = -Type76Dims1.e + Type76Dims1.a / 2
-        Eck(0).y = -ByRef_Bauteilbreite / 2 - Maxl1
+        Eck(0).y = -Bauteilbreite / 2 - Maxl1
         Eck(0).z = 0
         TransformObjFuncs.MoveObject(GebogenesLaschenEnde, Eck(0).x, Eck(0).y, Eck(0).z)
 

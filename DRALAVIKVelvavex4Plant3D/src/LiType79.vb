@@ -532,7 +532,7 @@ Module LiType79
         old_insertPartManual = insertPartManual
         strTemp = strLiArtikel
         Dim DimTYPE79_19 = DimDataDb.LiDB_GetType79_19(strLiArtikel, LiBreiteEing)
-        Dim DimTYPE65 As TypeStructs.TYPE61
+        Dim DimTYPE61 As TypeStructs.TYPE61
         Dim DimTYPE79_34_39 As TypeStructs.TYPE79_34_39
         Dim new_LiArtikel, V129_Artikel, V1212_Artikel, Traversen_Artikel As String
         old_E = LiEMass
@@ -568,9 +568,9 @@ Module LiType79
         If Mid(V1212_Artikel, 3, 1) = "1" Then
             V1212_Artikel = Left(V1212_Artikel, 2) & "2" & Mid(V1212_Artikel, 4, 3)
         End If
-        DimTYPE65 = DimDataDb.LiDB_GetType61(V1212_Artikel)
+        DimTYPE61 = DimDataDb.LiDB_GetType61(V1212_Artikel)
 
-        V1212_E_Mass = DimTYPE65.e
+        V1212_E_Mass = DimTYPE61.e
 
         new_LiArtikel = Mid(strTemp, 3, 1)
         ' This maps the size character to two characters of the traverse code. Characters not
