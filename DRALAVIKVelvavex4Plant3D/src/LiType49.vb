@@ -34,7 +34,7 @@ Module LiType49
             End If
 
             p(0).x = -.t / 2
-            ' The inner face sits at y = -(LiBreiteArtikel + 3)/2. After the mirror at 59 the
+            ' The inner face sits at y = -(LiBreiteArtikel + 3)/2. After the mirror below the
             ' plates stand LiBreiteArtikel + 3 apart, e.g. 103 for the manual width of 100.
             p(0).y = -(GlobalVars.LiBreiteArtikel + 3) / 2
             p(0).z = 0
@@ -90,7 +90,7 @@ Module LiType49
             alpha1 = Asin(.F / GlobalVars.LiRohrDM)
             DM1 = GlobalVars.LiRohrDM / 2 * Cos(alpha1)
             ' This is the same construction on the outer circle of radius LiRohrDM/2 + s at
-            ' half-width F/2 + s, so the line from 137 ends on the outer arc.
+            ' half-width F/2 + s, so the last line of the profile ends on the outer arc.
             alpha2 = Asin((.F + 2 * .s) / (GlobalVars.LiRohrDM + 2 * .s))
             DM2 = (GlobalVars.LiRohrDM / 2 + .s) * Cos(alpha2)
             ' Where the line y = -s meets the outer circle, so the web face at y = -s ends on the
@@ -212,7 +212,7 @@ Module LiType49
     Public Function Li_49_2(ByVal strLiArtikel As String) As Solid3d
         ' Everything after the sixth character is the variant code. Substring throws for an
         ' article shorter than six characters. Exactly six characters gives an empty typ, which
-        ' turns off the 45° turn at 373.
+        ' turns off the 45° turn of matTmp below.
         Dim typ As String = strLiArtikel.Substring(6, strLiArtikel.Length - 6)
         Dim alpha1, DM1 As Double
         Dim DM2, alpha2 As Double
@@ -236,7 +236,7 @@ Module LiType49
             If InStr(strLiArtikel, "G") > 0 Then
                 ' Example: E1 = 100 and vFF = 80 give 0.8 > 0.75, so vFF becomes 53.6. With E1 = 0
                 ' the Double division yields Infinity instead of throwing. The reduced vFF feeds
-                ' every later step: channel height, plate height and the profile at 396.
+                ' every later step: channel height, plate height and the cut-out profile below.
                 If .vFF / .E1 > 0.75 Then
                     .vFF = 0.67 * .vFF
                 End If
@@ -327,7 +327,7 @@ Module LiType49
             normSolContPlate.Dispose()
 
             ' Unlike the channel copies, each rotation here clones only the single plate kept in
-            ' solTmp3, giving one plate per listed angle. solTmp3 must stay undisposed until 322.
+            ' solTmp3, giving one plate per listed angle. solTmp3 must stay undisposed until all copies are made.
             If typ = "G3" Or _
                 typ = "G4" Or _
                 typ = "G2A" Then
@@ -361,7 +361,7 @@ Module LiType49
 
             ' alpha3 holds a length here: the extrusion depth B. With the centre at x = (-a + t -
             ' B)/2, the piece is centred on x = -a/2 + t/2, the mid-plane of the left wall, where
-            ' the cylinders at 426 also sit.
+            ' the spacer cylinders below also sit.
             p(10).x = (-.a + .t - .B) / 2 : p(10).y = 0 : p(10).z = .E1
             p(11) = p(10)
             p(11).x = p(11).x + .B
@@ -462,7 +462,7 @@ Module LiType49
                 curve(UBound(curve)) = CreateLine(p(0), p(1), "X")
                 p(0) = p(1)
                 p(0).x = p(0).x + .t : alpha3 = .t
-                ' alpha3 again holds a length, the wall thickness t. The copy at 418 covers the
+                ' alpha3 again holds a length, the wall thickness t. Its copy turned about Z covers the
                 ' opposite wall.
                 solDrilling = PlaSurProjFromFaceDef(curve, alpha3, "YZ")
                 solTmp2 = CType(solDrilling.Clone, Solid3d)
