@@ -350,7 +350,7 @@ Public Class LiJig_ConPoint1_Conf4
 
         ' Without a computed point, ComputedPoint has no meaningful value, so nothing is
         ' shown.
-        If CBool(e.Context.PointComputed) = False Then
+        If e.Context.PointComputed = False Then
             Exit Sub
         End If
 
@@ -644,7 +644,7 @@ Public Class LiJig_ConPoint2_Conf4
 
     Protected Sub MyPointMonitorEventHandler(ByVal sender As Object, ByVal e As PointMonitorEventArgs)
 
-        If CBool(e.Context.PointComputed) = False Then
+        If e.Context.PointComputed = False Then
             Exit Sub
         End If
 
