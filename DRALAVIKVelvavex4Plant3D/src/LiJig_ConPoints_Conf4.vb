@@ -400,7 +400,6 @@ Public Class LiJig_ConPoint1_Conf4
 
         Dim PPRES As PromptPointResult
         Dim last_pt As Point3d = Point3d.Origin
-        Dim _ret As SamplerStatus
         Try
             SamplerCallCounter += 1
             ' get new position
@@ -444,7 +443,6 @@ Public Class LiJig_ConPoint1_Conf4
                     Return SamplerStatus.Cancel
                 End Try
 
-                _ret = SamplerStatus.NoChange
                 Dim absValue As Double = Math.Abs(PtLocal1.Y)
                 ' A sample is rejected only when both the side offset and the height are out
                 ' of range. If just one of them is out, the other still updates below, and the

@@ -184,10 +184,8 @@ Public Class LiJig_PipeCenter
                 ' Projects the cursor onto the pipe axis, where t is the signed distance from the
                 ' start point along the axis. Example: start (0,0,0), end (10,0,0) and cursor
                 ' (3,4,5) give t = 3 and the point (3,0,0).
-                Dim m_Afactr As Double = StartToPt.DotProduct(Rohrnormale)
-                Dim m_scaleFaktr As Double = m_Afactr
-                Dim m_Afactor As Vector3d = m_scaleFaktr * Rohrnormale
-                pt = m_Pipe.StartPoint + m_Afactor
+                Dim t As Double = StartToPt.DotProduct(Rohrnormale)
+                pt = m_Pipe.StartPoint + t * Rohrnormale
             End If
 
             StartToPt = (pt - m_Pipe.StartPoint)

@@ -132,8 +132,7 @@ Public Class SupportDef
             acUCSTblRec.YAxis = Vector3d.ZAxis
             ' Set the current UCS to the new UCS
             Dim pViewportTableRecord As ViewportTableRecord
-            Dim vpId As ObjectId = acDoc.Editor.ActiveViewportId
-            pViewportTableRecord = acTrans.GetObject(vpId, OpenMode.ForWrite)
+            pViewportTableRecord = acTrans.GetObject(acDoc.Editor.ActiveViewportId, OpenMode.ForWrite)
             pViewportTableRecord.IconAtOrigin = True
             pViewportTableRecord.IconEnabled = True
             pViewportTableRecord.SetUcs(acUCSTblRec.ObjectId)
