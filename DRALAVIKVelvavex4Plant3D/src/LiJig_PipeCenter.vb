@@ -45,7 +45,7 @@ Public Class LiJig_PipeCenter
             angle_ = Math.Abs(angle_)
             ' An axis within 4° of world Z, pointing either way, counts as a vertical pipe ("V").
             ' Every other pipe, including tilted ones, is handled as "H".
-            If angle_ <= (Math.PI / 180 * 4) Or angle_ >= (Math.PI / 180 * 176) Then
+            If angle_ <= (Piover180 * 4) Or angle_ >= (Piover180 * 176) Then
                 ' Lasche ist horizontal
                 '------------------------------------------------------------
                 m_PipeKind = "V"                                           ' Übergebener Rohrtyp passt nicht zum Rohr
@@ -57,7 +57,7 @@ Public Class LiJig_PipeCenter
                     m_ConfigNo = 4
                 End If
             Else
-                If (Math.PI / 180 * 86) <= angle_ Or angle_ <= (Math.PI / 180 * 94) Then
+                If (Piover180 * 86) <= angle_ Or angle_ <= (Piover180 * 94) Then
                     ' Lasche ist vertikal
                     '------------------------------------------------------------
                     m_PipeKind = "H"
@@ -196,7 +196,7 @@ Public Class LiJig_PipeCenter
             ' from the start and 2 from the end, so it snaps to the end point.
             If StartToPt.IsZeroLength = False And EndToPoint.IsZeroLength = False Then
                 Dim Winkel = Math.Abs(StartToPt.GetAngleTo(EndToPoint))
-                If Winkel < (Math.PI / 180) Then
+                If Winkel < Piover180 Then
                     If StartToPt.Length < EndToPoint.Length Then
                         pt = m_Pipe.StartPoint
                     Else
