@@ -142,15 +142,15 @@ Public Class LiJig_ConPointTopCenter_Conf5
                 If (lastpt - last_pt).Length < 0.001 Then
                     Return SamplerStatus.NoChange
                 End If
-                Dim X_Direction As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
-                Dim PtLocal1 As Point3d = lastpt.TransformBy(Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, X_Direction, Vector3d.ZAxis,
+                Dim Y_Direction As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
+                Dim PtLocal1 As Point3d = lastpt.TransformBy(Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, Y_Direction, Vector3d.ZAxis,
                                                                                              Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis))
                 If (PtLocal1.Z < m_Min_Z) Or (m_Max_Z < PtLocal1.Z) Then
                     Return SamplerStatus.NoChange
                 End If
                 m_SupportEdim = PtLocal1.Z
                 m_TopCenterPoint = New Point3d(0, 0, PtLocal1.Z).TransformBy(Matrix3d.AlignCoordinateSystem(Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis,
-                                                                                                            m_PipeCenterPoint, m_SupportOri, X_Direction, Vector3d.ZAxis))
+                                                                                                            m_PipeCenterPoint, m_SupportOri, Y_Direction, Vector3d.ZAxis))
                 Return SamplerStatus.OK
             End If
         Catch Ex As System.Exception
@@ -361,18 +361,18 @@ Public Class LiJig_ConPoint1_Conf4
             ' m_SupportOri sideways, and Z as world Z. The three axes are only orthogonal when
             ' m_SupportOri is horizontal. If m_SupportOri is parallel to world Z, the cross
             ' product is zero and the frame collapses.
-            Dim X_Direction As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
+            Dim Y_Direction As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
             ' build matrix of real coordinate system
-            Dim _matOCS2UCS As Matrix3d = Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, X_Direction, Vector3d.ZAxis,
+            Dim _matUCS2OCS As Matrix3d = Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, Y_Direction, Vector3d.ZAxis,
                                                                          Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis)
-            Dim lastptLocal As Point3d = monitoredPt.TransformBy(_matOCS2UCS)
+            Dim monitoredPtLocal As Point3d = monitoredPt.TransformBy(_matUCS2OCS)
 
             ' Height is the cursor's Z offset above the pipe center, so points below the pipe
             ' show negative values.
-            Dim EDIM As Double = lastptLocal.Z
+            Dim EDIM As Double = monitoredPtLocal.Z
             ' The support is symmetric about the pipe center, so the cursor's sideways
             ' distance is half the width. A point 150 to either side shows a width of 300.
-            Dim WDIM As Double = Math.Abs(lastptLocal.Y) * 2
+            Dim WDIM As Double = Math.Abs(monitoredPtLocal.Y) * 2
 
             Dim DecimalMask As String = "F0"
 
@@ -425,9 +425,9 @@ Public Class LiJig_ConPoint1_Conf4
                 Dim _matUCS2OCS As Matrix3d
                 Dim PtLocal1 As Point3d
                 Try
-                    Dim X_Direction As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
+                    Dim Y_Direction As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
                     ' build matrix of real coordinate system
-                    _matUCS2OCS = Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, X_Direction, Vector3d.ZAxis,
+                    _matUCS2OCS = Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, Y_Direction, Vector3d.ZAxis,
                                                                  Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis)
                     ' translate in local coordinates
                     PtLocal1 = lastpt.TransformBy(_matUCS2OCS)
@@ -470,10 +470,10 @@ Public Class LiJig_ConPoint1_Conf4
                 'set m_ConPt as LOCAL value
                 '--------------------------
 
-                Dim X_Direction1 As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
+                Dim Y_Direction1 As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
                 ' build matrix of real coordinate system
                 Dim _matLCS2UCS As Matrix3d = Matrix3d.AlignCoordinateSystem(Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis,
-                                                                 m_PipeCenterPoint, m_SupportOri, X_Direction1, Vector3d.ZAxis)
+                                                                 m_PipeCenterPoint, m_SupportOri, Y_Direction1, Vector3d.ZAxis)
                 ' translate in UCS
                 m_ConPoint1 = PtLocal1.TransformBy(_matLCS2UCS)
 
@@ -649,16 +649,16 @@ Public Class LiJig_ConPoint2_Conf4
         Dim monitoredPt As Point3d = e.Context.ComputedPoint
 
         Try
-            Dim X_Direction As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
+            Dim Y_Direction As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
             ' build matrix of real coordinate system
-            Dim _matOCS2UCS As Matrix3d = Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, X_Direction, Vector3d.ZAxis,
+            Dim _matUCS2OCS As Matrix3d = Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, Y_Direction, Vector3d.ZAxis,
                                                                          Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis)
-            Dim lastptLocal As Point3d = monitoredPt.TransformBy(_matOCS2UCS)
+            Dim monitoredPtLocal As Point3d = monitoredPt.TransformBy(_matUCS2OCS)
 
             Dim EDIM1 As Double = m_SupportEdim
             ' Height 2 is live from the cursor, while Height 1 and the width are shown
             ' unchanged from the constructor.
-            Dim EDIM2 As Double = lastptLocal.Z
+            Dim EDIM2 As Double = monitoredPtLocal.Z
             Dim WDIM As Double = m_width
 
             Dim DecimalMask As String = "F0"

@@ -109,29 +109,29 @@ Public Class LiJig_TrapezeEdgePoint_Conf5
         Try
             Dim _SelPt As Point3d
             '   GET SUPPORTS ORIENTATION VECTOR BY CROSS PRODUCT 
-            Dim SupportOriZ As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
+            Dim Y_Dir As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
             ' This matrix maps world points into a support frame: origin at the pipe centre, X
             ' along the support orientation, Y horizontal across it, Z straight up. The support
             ' orientation must not be vertical, or the cross product is zero and there is no valid
             ' frame.
-            Dim _mtxA As Matrix3d = Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, SupportOriZ, Vector3d.ZAxis,
+            Dim _mtxA As Matrix3d = Matrix3d.AlignCoordinateSystem(m_PipeCenterPoint, m_SupportOri, Y_Dir, Vector3d.ZAxis,
                                                                    Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis)
             Dim tmpPt1 As Point3d = monitoredPt.TransformBy(_mtxA)
             Dim _TrapezeOff As Double = tmpPt1.Z
             ' The trapeze is symmetric about the pipe, so the width is twice the side offset. A
             ' cursor 300 mm to either side shows a width of 600.
             Dim _Width As Double = Math.Abs(tmpPt1.Y) * 2
-            Dim tmpStr As String = "F0"
+            Dim DecimalMask As String = "F0"
             ' A scale factor of 1 means the drawing is in millimetres, so the values are shown as
             ' whole numbers. Other units show three decimals.
             If m_scaleFactor_MM2AcadUnits = 1 Then
                 _TrapezeOff = Math.Round(_TrapezeOff)
                 _Width = Math.Round(_Width)
             Else
-                tmpStr = "F3"
+                DecimalMask = "F3"
             End If
             ' The tooltip shows every computed point, including ones the sampler will reject.
-            e.AppendToolTipText(String.Format("Support information: Trapeze Offset = {0} / Width = {1}", _TrapezeOff.ToString(tmpStr), _Width.ToString(tmpStr)))
+            e.AppendToolTipText(String.Format("Support information: Trapeze Offset = {0} / Width = {1}", _TrapezeOff.ToString(DecimalMask), _Width.ToString(DecimalMask)))
         Catch ex As Exception
             LogAndPrint(ex)
         End Try
@@ -143,7 +143,7 @@ Public Class LiJig_TrapezeEdgePoint_Conf5
             SamplerCallCounter += 1
             LogAndPrint("LiJig_ConPoint.Sampler: call counter = " & SamplerCallCounter.ToString() & vbCrLf)
             'save last position
-            Dim _currPos As Point3d = lastpt
+            Dim _prevPos As Point3d = lastpt
             '     select a point with point jigging
             Dim DirPrPtr As PromptPointResult = prompts.AcquirePoint(jigOpt)
             '     check keywords
@@ -161,7 +161,7 @@ Public Class LiJig_TrapezeEdgePoint_Conf5
                 If DirPrPtr.Status = PromptStatus.OK Then
                     lastpt = DirPrPtr.Value
                     '         check whether selected point is not equal to the last sampled point
-                    If (lastpt - _currPos).Length < 0.001 Then
+                    If (lastpt - _prevPos).Length < 0.001 Then
                         '             if its same pt, return no changed
                         Return SamplerStatus.NoChange
                     Else
