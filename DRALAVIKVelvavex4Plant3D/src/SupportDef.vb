@@ -24,7 +24,7 @@ Public Class MyKeywordBreakException : Inherits System.Exception
 End Class
 
 Public Class SupportDef
-    Shared m_mrkers As New DBObjectCollection
+    Shared m_markers As New DBObjectCollection
     Shared intColl As New IntegerCollection 'Integer collection defining which view ports the jig should appear on. For more details refer to SetUcs method of AbstractViewTableRecord class.
     ''' <summary>
     ''' Event handler for keyword input.
@@ -98,11 +98,11 @@ Public Class SupportDef
     Private Shared Sub ClearMarkers()
         ' Each marker is erased with the same viewport collection it was drawn with and then
         ' disposed. The collection is cleared only after all of them are gone.
-        For i As Integer = m_mrkers.Count - 1 To 0 Step -1
-            GraphicsInterface.TransientManager.CurrentTransientManager.EraseTransient(m_mrkers(i), intColl)
-            m_mrkers(i).Dispose()
+        For i As Integer = m_markers.Count - 1 To 0 Step -1
+            GraphicsInterface.TransientManager.CurrentTransientManager.EraseTransient(m_markers(i), intColl)
+            m_markers(i).Dispose()
         Next
-        m_mrkers.Clear()
+        m_markers.Clear()
     End Sub
     ''' <summary>
     ''' This works inside the caller's transaction and does not commit, so the caller must commit

@@ -203,13 +203,13 @@ Partial Public Class VELVAVEX
         ' Needs an open Plant project. Only the part registered as "PnId" is looked up.
         Dim PnpProjects = PlantApplication.CurrentProject.ProjectParts
         Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
-        Dim retro = PnpProjects.Item("PnId")
+        Dim PnIdProject = PnpProjects.Item("PnId")
         ' When the lookup yields Nothing, Nothing is passed on to the caller.
-        If retro Is Nothing Then
+        If PnIdProject Is Nothing Then
             Return Nothing
         End If
 
-        Return retro
+        Return PnIdProject
 
     End Function
 
