@@ -87,11 +87,11 @@ Public Class LiJig_ConPointBottomCenter
     ''' </summary>
     Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
         Dim PPRES As PromptPointResult
-        Dim last_pt As Point3d = Point3d.Origin
+        Dim prevPt As Point3d = Point3d.Origin
         Try
             SamplerCallCounter += 1
             GlobalFunctions.LogAndPrint("LiJig_ConPointBottomCenter.Sampler: call counter = " + SamplerCallCounter.ToString + vbCrLf)
-            last_pt = lastpt
+            prevPt = lastpt
             PPRES = prompts.AcquirePoint(jigOpt)
             If PPRES.Status = PromptStatus.Keyword Then
                 If PPRES.StringResult = "X" Then
@@ -102,7 +102,7 @@ Public Class LiJig_ConPointBottomCenter
                 Return SamplerStatus.OK
             ElseIf PPRES.Status = PromptStatus.OK Then
                 lastpt = PPRES.Value
-                If (lastpt - last_pt).Length < 0.001 Then
+                If (lastpt - prevPt).Length < 0.001 Then
                     Return SamplerStatus.NoChange
                 End If
                 Dim NewYv As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)

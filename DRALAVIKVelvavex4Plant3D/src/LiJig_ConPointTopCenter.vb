@@ -90,12 +90,12 @@ Public Class LiJig_ConPointTopCenter
     Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
 
         Dim PPRES As PromptPointResult
-        Dim last_pt As Point3d = Point3d.Origin
+        Dim prevPt As Point3d = Point3d.Origin
         Try
             SamplerCallCounter += 1
             ' get new position
             LogAndPrint("LiJig_ConPointTopCenter.Sampler: call counter = " + SamplerCallCounter.ToString + vbCrLf)
-            last_pt = lastpt
+            prevPt = lastpt
             PPRES = prompts.AcquirePoint(jigOpt)
             If PPRES.Status = PromptStatus.Keyword Then
                 If PPRES.StringResult = "X" Then
@@ -107,7 +107,7 @@ Public Class LiJig_ConPointTopCenter
             ElseIf PPRES.Status = PromptStatus.OK Then
                 lastpt = PPRES.Value
                 ' does position differ from previous?
-                If (lastpt - last_pt).Length < 0.001 Then
+                If (lastpt - prevPt).Length < 0.001 Then
                     Return SamplerStatus.NoChange
                 End If
                 Dim Y_Dir As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)

@@ -122,12 +122,12 @@ Public Class LiJig_ConPointTopCenter_Conf5
     Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
 
         Dim PPRES As PromptPointResult
-        Dim last_pt As Point3d = Point3d.Origin
+        Dim prevPt As Point3d = Point3d.Origin
         Try
             SamplerCallCounter += 1
             ' get new position
             LogAndPrint("LiJig_ConPointTopCenter_Conf5.Sampler: call counter = " + SamplerCallCounter.ToString + vbCrLf)
-            last_pt = lastpt
+            prevPt = lastpt
             PPRES = prompts.AcquirePoint(jigOpt)
             If PPRES.Status = PromptStatus.Keyword Then
                 If PPRES.StringResult = "X" Then
@@ -139,7 +139,7 @@ Public Class LiJig_ConPointTopCenter_Conf5
             ElseIf PPRES.Status = PromptStatus.OK Then
                 ' this jig has no point monitor, the picked point is taken directly
                 lastpt = PPRES.Value
-                If (lastpt - last_pt).Length < 0.001 Then
+                If (lastpt - prevPt).Length < 0.001 Then
                     Return SamplerStatus.NoChange
                 End If
                 Dim Y_Direction As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
@@ -399,12 +399,12 @@ Public Class LiJig_ConPoint1_Conf4
     Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
 
         Dim PPRES As PromptPointResult
-        Dim last_pt As Point3d = Point3d.Origin
+        Dim prevPt As Point3d = Point3d.Origin
         Try
             SamplerCallCounter += 1
             ' get new position
             LogAndPrint("LiJig_ConPoint.Sampler: call counter = " + SamplerCallCounter.ToString + vbCrLf)
-            last_pt = lastpt
+            prevPt = lastpt
             PPRES = prompts.AcquirePoint(jigOpt)
             If PPRES.Status = PromptStatus.Keyword Then
                 ' if keyword, get new point within command, jig does not sample!
@@ -419,7 +419,7 @@ Public Class LiJig_ConPoint1_Conf4
             ElseIf PPRES.Status = PromptStatus.OK Then
                 lastpt = PPRES.Value
                 ' does position differ from previous?
-                If (lastpt - last_pt).Length < 0.001 Then
+                If (lastpt - prevPt).Length < 0.001 Then
                     Return SamplerStatus.NoChange
                 End If
                 Dim _matUCS2OCS As Matrix3d
@@ -687,13 +687,13 @@ Public Class LiJig_ConPoint2_Conf4
     Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
 
         Dim PPRES As PromptPointResult
-        Dim last_pt As Point3d = Point3d.Origin
+        Dim prevPt As Point3d = Point3d.Origin
         Try
             SamplerCallCounter += 1
             ' get new position
             LogAndPrint("LiJig_ConPoint.Sampler: call counter = " + SamplerCallCounter.ToString + vbCrLf)
             ' The position tested below is the picked PPRES.Value, against the last sampled one.
-            last_pt = lastpt
+            prevPt = lastpt
             PPRES = prompts.AcquirePoint(jigOpt)
             If PPRES.Status = PromptStatus.Keyword Then
                 ' if keyword, get new point within command, jig does not sample!
@@ -707,7 +707,7 @@ Public Class LiJig_ConPoint2_Conf4
             ElseIf PPRES.Status = PromptStatus.OK Then
                 lastpt = PPRES.Value
                 ' does position differ from previous?
-                If (lastpt - last_pt).Length < 0.001 Then
+                If (lastpt - prevPt).Length < 0.001 Then
                     Return SamplerStatus.NoChange
                 End If
                 Dim _matUCS2OCS As Matrix3d

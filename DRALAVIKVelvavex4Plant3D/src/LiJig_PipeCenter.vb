@@ -218,7 +218,7 @@ Public Class LiJig_PipeCenter
     Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
 
         Dim PPRES As PromptPointResult
-        Dim last_pt As Point3d = m_PipeCenterPoint
+        Dim prevPt As Point3d = m_PipeCenterPoint
         Try
             PPRES = prompts.AcquirePoint(jigOpt)
             If PPRES.Status = PromptStatus.Keyword Then
@@ -252,7 +252,7 @@ Public Class LiJig_PipeCenter
                 Return SamplerStatus.OK
             ElseIf PPRES.Status = PromptStatus.OK Then
                 ' does position differ from previous?
-                If (m_PipeCenterPoint - last_pt).Length < 0.001 Then
+                If (m_PipeCenterPoint - prevPt).Length < 0.001 Then
                     Return SamplerStatus.NoChange
                 End If
                 Return SamplerStatus.OK
