@@ -45,7 +45,7 @@ Public Class LiJig_PipeCenter
             angle_ = Math.Abs(angle_)
             ' An axis within 4° of world Z, pointing either way, counts as a vertical pipe ("V").
             ' Every other pipe, including tilted ones, is handled as "H".
-            If angle_ <= (Math.PI / 180 * 4) Or angle_ >= (Math.PI / 180 * 176) Then
+            If angle_ <= (Piover180 * 4) Or angle_ >= (Piover180 * 176) Then
                 ' Lasche ist horizontal
                 '------------------------------------------------------------
                 m_PipeKind = "V"                                           ' Übergebener Rohrtyp passt nicht zum Rohr
@@ -57,7 +57,7 @@ Public Class LiJig_PipeCenter
                     m_ConfigNo = 4
                 End If
             Else
-                If (Math.PI / 180 * 86) <= angle_ Or angle_ <= (Math.PI / 180 * 94) Then
+                If (Piover180 * 86) <= angle_ Or angle_ <= (Piover180 * 94) Then
                     ' Lasche ist vertikal
                     '------------------------------------------------------------
                     m_PipeKind = "H"
@@ -184,10 +184,8 @@ Public Class LiJig_PipeCenter
                 ' Projects the cursor onto the pipe axis, where t is the signed distance from the
                 ' start point along the axis. Example: start (0,0,0), end (10,0,0) and cursor
                 ' (3,4,5) give t = 3 and the point (3,0,0).
-                Dim m_Afactr As Double = StartToPt.DotProduct(Rohrnormale)
-                Dim m_scaleFaktr As Double = m_Afactr
-                Dim m_Afactor As Vector3d = m_scaleFaktr * Rohrnormale
-                pt = m_Pipe.StartPoint + m_Afactor
+                Dim t As Double = StartToPt.DotProduct(Rohrnormale)
+                pt = m_Pipe.StartPoint + t * Rohrnormale
             End If
 
             StartToPt = (pt - m_Pipe.StartPoint)
@@ -198,7 +196,7 @@ Public Class LiJig_PipeCenter
             ' from the start and 2 from the end, so it snaps to the end point.
             If StartToPt.IsZeroLength = False And EndToPoint.IsZeroLength = False Then
                 Dim Winkel = Math.Abs(StartToPt.GetAngleTo(EndToPoint))
-                If Winkel < (Math.PI / 180) Then
+                If Winkel < Piover180 Then
                     If StartToPt.Length < EndToPoint.Length Then
                         pt = m_Pipe.StartPoint
                     Else
@@ -220,7 +218,7 @@ Public Class LiJig_PipeCenter
     Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
 
         Dim PPRES As PromptPointResult
-        Dim last_pt As Point3d = m_PipeCenterPoint
+        Dim prevPt As Point3d = m_PipeCenterPoint
         Try
             PPRES = prompts.AcquirePoint(jigOpt)
             If PPRES.Status = PromptStatus.Keyword Then
@@ -254,7 +252,7 @@ Public Class LiJig_PipeCenter
                 Return SamplerStatus.OK
             ElseIf PPRES.Status = PromptStatus.OK Then
                 ' does position differ from previous?
-                If (m_PipeCenterPoint - last_pt).Length < 0.001 Then
+                If (m_PipeCenterPoint - prevPt).Length < 0.001 Then
                     Return SamplerStatus.NoChange
                 End If
                 Return SamplerStatus.OK
