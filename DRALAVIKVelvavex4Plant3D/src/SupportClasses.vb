@@ -10,10 +10,4 @@ Namespace SupportClasses
         Inherits Support
     End Class
 
-    ''' <summary>
-    ''' Named by an Imports in SupportDef.vb; no member of it is used.
-    ''' </summary>
-    Public Class MeasurementWithTolerance
-    End Class
-
 End Namespace

@@ -16,7 +16,6 @@ Imports Autodesk.ProcessPower.ProjectManager
 Imports Autodesk.ProcessPower.DataObjects
 Imports Autodesk.ProcessPower.PnP3dObjects
 Imports System.ComponentModel
-Imports DRALAVIK.Velvavex4Plant3D.SupportClasses.MeasurementWithTolerance
 ''' <summary>
 ''' Exception class to break out of keyword input.
 ''' </summary>
