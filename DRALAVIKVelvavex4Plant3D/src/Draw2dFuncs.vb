@@ -6,8 +6,7 @@ Module Draw2dFuncs
         Dim startPt As New Geometry.Point3d(p1.x, p1.y, p1.z)
         Dim endPt As New Geometry.Point3d(p2.x, p2.y, p2.z)
         ' New and not yet in any database; the caller must append it to a block table record.
-        Dim l As Entity = New Line(startPt, endPt)
-        Return l
+        Return New Line(startPt, endPt)
     End Function
 
     Public Function CreateArc(ByVal cp As TypeDefs.Vector, ByVal radius As Double, ByVal startAngle As Double, ByVal endAngle As Double, Optional ByVal NormalDirection As String = "X") As Entity
@@ -26,7 +25,6 @@ Module Draw2dFuncs
         End If
         Dim dwgCenterPoint As New Geometry.Point3d(cp.x, cp.y, cp.z)
         ' Angles are radians, counterclockwise about cn.
-        Dim a As Entity = New Arc(dwgCenterPoint, cn, radius, startAngle, endAngle)
-        Return a
+        Return New Arc(dwgCenterPoint, cn, radius, startAngle, endAngle)
     End Function
 End Module

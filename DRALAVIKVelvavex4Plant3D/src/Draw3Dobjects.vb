@@ -266,7 +266,6 @@ Module Draw3Dobjects
       Dim cent2 As Point3d
       Dim myCol As DBObjectCollection
       Dim midCenter As Point3d
-      Dim solidResult As Object = Nothing
       Dim revCenter As Point3d = New Point3d(Center.x, Center.y, Center.z)
       midCenter = New Point3d(upkt(0).x, upkt(0).y + (upkt(1).y - upkt(0).y) / 2, upkt(0).z)
       Dim radius As Double = Abs(upkt(0).y - upkt(1).y) / 2
@@ -290,8 +289,7 @@ Module Draw3Dobjects
       Next
       myCol.Dispose()
 
-      solidResult = solergebnis
-      Return solidResult
+      Return solergebnis
 
    End Function
 
@@ -305,7 +303,6 @@ Module Draw3Dobjects
       Dim cent2 As Point3d
       Dim myCol As DBObjectCollection
       Dim i As Integer
-      Dim solidResult As Object = Nothing
       Dim plaspts As New Point3dCollection()
       For i = 0 To 3
          plaspts.Add(New Point3d(ecken(i).x, ecken(i).y, ecken(i).z))
@@ -328,8 +325,7 @@ Module Draw3Dobjects
       myCol.Dispose()
       regCol.Dispose()
       reg.Dispose()
-      solidResult = solergebnis
-      Return solidResult
+      Return solergebnis
    End Function
 
 End Module

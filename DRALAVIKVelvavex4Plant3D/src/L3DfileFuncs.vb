@@ -145,8 +145,7 @@ Partial Module L3DfileFuncs
         ' Positions are 1-based and inclusive; start 5 and end 9 take characters 5 to 9. They stay
         ' 0 until IsHeadline has accepted a headline, and Mid throws on a start of 0. A line
         ' shorter than the start yields an empty string.
-        Dim ret As String = Mid(s, pos1, pos2 - pos1 + 1)
-        Return Trim(ret)
+        Return Trim(Mid(s, pos1, pos2 - pos1 + 1))
     End Function
 
     'neue Spaltenstruktur

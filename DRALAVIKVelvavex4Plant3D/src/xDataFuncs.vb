@@ -72,10 +72,9 @@ Partial Module xDataFuncs
                 If BlockPos <> -99999 Then
                     AddDouble2XdataArray("BlockPos", BlockPos)
                 End If
-                Dim resPart As ResultBuffer = New ResultBuffer(xDataArray)
                 ' The entity must be open for write. This sets the data for the application named
                 ' in the buffer, and that name must already be registered in the drawing.
-                part.XData = resPart
+                part.XData = New ResultBuffer(xDataArray)
             End If
 
         Catch ex As Exception
@@ -140,8 +139,7 @@ Partial Module xDataFuncs
     Public Function XdataForDralavikSupport(SupportGeneratedBy As String) As ResultBuffer
         ' This rebuilds the shared array, replacing anything built before.
         SetXDataArray(SupportGeneratedBy)
-        Dim res As ResultBuffer = New ResultBuffer(xDataArray)
-        Return res
+        Return New ResultBuffer(xDataArray)
     End Function
 
 
