@@ -98,7 +98,7 @@ Module BlockGroup_Utils
             Dim grp As New Group
             group_dict.SetAt(GroupName, grp)
             myT.AddNewlyCreatedDBObject(grp, True)
-            Dim ToSupport As Matrix3d = Matrix3d.Displacement(InsertPosition.GetAsVector) * Matrix3d.Rotation(Zangle * (PI / 180), Vector3d.ZAxis, Point3d.Origin)
+            Dim ToSupport As Matrix3d = Matrix3d.Displacement(InsertPosition.GetAsVector) * Matrix3d.Rotation(Zangle * Piover180, Vector3d.ZAxis, Point3d.Origin)
             For Each part As DralavikSupportClasses_V19.L3DfileFuncs.PartStructure In Parts
                 Dim curEntity As Entity = MakePartBlock(part, db, myT)
                 curEntity.TransformBy(ToSupport)
@@ -195,7 +195,7 @@ Module BlockGroup_Utils
                     sup.Position = InsertPosition
                     ' Zangle is in degrees and the support rotation is in radians, so 90 becomes
                     ' PI / 2, about 1.5708.
-                    sup.Rotation = Zangle * (PI / 180)
+                    sup.Rotation = Zangle * Piover180
 
                     Dim dirVec As Vector3d
                     ' Without a selected pipe the port points along +Z. Otherwise it points along
