@@ -779,7 +779,7 @@ Module BlockGroup_Utils
         If grp Is Nothing Then Return IsBlockDralavikSupport(SupportName)
         If grp.XData IsNot Nothing Then
             For Each x As TypedValue In grp.XData
-                If x.TypeCode = 1001 AndAlso x.Value.ToString = "DRALAVIK_SUPPORT" Then Return True
+                If x.TypeCode = 1001 AndAlso x.Value.ToString = xDataFuncs.appName_Support Then Return True
             Next
         End If
         Return False
@@ -828,7 +828,7 @@ Module BlockGroup_Utils
                                 LogAndPrint("TypedVale [" & a.ToString & ", " & b.ToString & "]")
                                 If a = 1001 Then
                                     'code 1001 and string value: application name
-                                    If b.ToString = "DRALAVIK_SUPPORT" Then
+                                    If b.ToString = xDataFuncs.appName_Support Then
                                         LogAndPrint(">>>>>>>>>> APPLICATION NAME 'DRALAVIK_SUPPORT' FOUND !!! <<<<<<<<<<<<")
                                         retval = True
                                     End If
@@ -868,7 +868,7 @@ Module BlockGroup_Utils
                     LogAndPrint("TypedVale [" & a.ToString & ", " & b.ToString & "]")
                     If a = 1001 Then
                         'code 1001 and string value: application name
-                        If b.ToString = "DRALAVIK_PART" Then
+                        If b.ToString = xDataFuncs.appName_Part Then
                             LogAndPrint(">>>>>>>>>> APPLICATION NAME 'DRALAVIK_PART' FOUND !!! <<<<<<<<<<<<")
                             retval = True
                         End If
