@@ -127,12 +127,12 @@ Module BlockGroup_Utils
         Dim myId As ObjectId
         Dim tm As TransactionManager = db.TransactionManager
         Dim myT As Transaction = tm.StartTransaction()
-        Dim Routename As String, Pipename As String, MlGrName As String
+        Dim pipePortName As String, Pipename As String, supportPortName As String
         Pipename = BlockName
         ' The support port is named "Route_" plus the block name, and the connection step finds it
         ' by this prefix. The pipe port gets the bare block name.
-        MlGrName = "Route_" & Pipename
-        Routename = "" & Pipename
+        supportPortName = "Route_" & Pipename
+        pipePortName = "" & Pipename
 
         Try
             ' Add the AcPp3d AppName to the table
@@ -213,7 +213,7 @@ Module BlockGroup_Utils
                     'add the port to blockreference
                     Dim newPort As Port = New Port
                     With newPort
-                        .Name = MlGrName
+                        .Name = supportPortName
                         .IsDynamic = False
                         .IsSymbolic = False
                         .Position = InsertPosition
@@ -339,29 +339,29 @@ Module BlockGroup_Utils
                         ' One pipie will be selected by user on the CircuitUnderPressure-pencil-button
                         Try
 
-                            Dim ClosestPipePorts1 As Port = Nothing
-                            Dim ClosestPipePorts As PortCollection = Nothing
-                            ClosestPipePorts = sup.GetPorts(PortType.AllFlags)
-                            For Each ThePort As Port In ClosestPipePorts
+                            Dim supportPort As Port = Nothing
+                            Dim supportPorts As PortCollection = Nothing
+                            supportPorts = sup.GetPorts(PortType.AllFlags)
+                            For Each ThePort As Port In supportPorts
                                 ' The prefix compare ignores case. If several ports match, the
                                 ' last one wins.
                                 If Left(ThePort.Name, "Route_".Length).ToUpper = "Route_".ToUpper Then
-                                    ClosestPipePorts1 = ThePort
+                                    supportPort = ThePort
                                 End If
                             Next
-                            If ClosestPipePorts1 IsNot Nothing Then
+                            If supportPort IsNot Nothing Then
                                 'Rohr abrufen
                                 Dim myPipe As Pipe = myT.GetObject(SelectedPipeOid, OpenMode.ForWrite)
 
                                 Dim newPortnPipe As Port = New Port
                                 With newPortnPipe
-                                    .Name = Routename
+                                    .Name = pipePortName
                                     .IsDynamic = True
-                                    .Position = New Point3d(ClosestPipePorts1.Position.X, ClosestPipePorts1.Position.Y, ClosestPipePorts1.Position.Z)     'startpoint
+                                    .Position = New Point3d(supportPort.Position.X, supportPort.Position.Y, supportPort.Position.Z)     'startpoint
                                     ' The pipe port gets the support port's position and the
                                     ' reversed direction, so the two ports face each other. The
                                     ' check before Connect below needs exactly this.
-                                    .Direction = -1 * ClosestPipePorts1.Direction 'MoveVector
+                                    .Direction = -1 * supportPort.Direction 'MoveVector
                                 End With
 
                                 'add the port to pipe
@@ -375,7 +375,7 @@ Module BlockGroup_Utils
                                 'noch einen id für das Element selbst beschaffen:
 
                                 Dim secondPair As New Pair
-                                secondPair.Port = ClosestPipePorts1
+                                secondPair.Port = supportPort
                                 secondPair.ObjectId = myId
 
 
@@ -681,9 +681,9 @@ Module BlockGroup_Utils
                 Dim eObj As DBObject = tm.GetObject(myId, OpenMode.ForWrite, True)
                 ' Each id is taken out of the group before its entity is erased.
                 grp.Remove(myId)
-                Dim namedObjDict As Entity = myT.GetObject(myId, OpenMode.ForWrite)
+                Dim groupEntity As Entity = myT.GetObject(myId, OpenMode.ForWrite)
 
-                namedObjDict.Erase()
+                groupEntity.Erase()
             Next
 
             grp.Erase()
