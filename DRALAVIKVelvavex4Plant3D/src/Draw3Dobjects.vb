@@ -19,15 +19,15 @@ Module Draw3Dobjects
          colDBObjs.Add(entity(i))
       Next
       Try
-         Dim noCollection As DBObjectCollection = Region.CreateFromCurves(colDBObjs)
-         Dim reg As Region = noCollection(0)
+         Dim regCol As DBObjectCollection = Region.CreateFromCurves(colDBObjs)
+         Dim reg As Region = regCol(0)
          ' Extrude follows the region normal, and a negative height reverses it. A face whose
          ' normal points along -X, -Y or -Z is therefore extruded toward the positive axis.
          If reg.Normal.X < 0 Or reg.Normal.Y < 0 Or reg.Normal.Z < 0 Then dicke = -dicke
          Dim solergebnis As New Solid3d
          solergebnis.Extrude(reg, dicke, 0)
 
-         noCollection.Dispose()
+         regCol.Dispose()
          reg.Dispose()
         Return solergebnis
       Catch ex As Exception
@@ -63,12 +63,12 @@ Module Draw3Dobjects
       Dim plaColl As New DBObjectCollection
       plaColl.Add(polyline)
 
-      Dim noCollection As DBObjectCollection = Nothing
+      Dim regCol As DBObjectCollection = Nothing
       Try
          ' Create our Region from the provided DBObjectCollection
          ' (which contains our closed Polyline3d)
-         noCollection = Region.CreateFromCurves(plaColl)
-         Dim reg As Region = noCollection(0)
+         regCol = Region.CreateFromCurves(plaColl)
+         Dim reg As Region = regCol(0)
          ' Same sign rule as in PlaSurProjFromFaceDef.
          If reg.Normal.X < 0 Or reg.Normal.Y < 0 Or reg.Normal.Z < 0 Then dicke = -dicke
          solergebnis = New Solid3d()
@@ -78,8 +78,8 @@ Module Draw3Dobjects
          If solergebnis IsNot Nothing Then solergebnis.Dispose()
          Throw ex
       Finally
-         If noCollection IsNot Nothing Then
-            For Each r As DBObject In noCollection
+         If regCol IsNot Nothing Then
+            For Each r As DBObject In regCol
                r.Dispose()
             Next
          End If
@@ -113,20 +113,20 @@ Module Draw3Dobjects
       Dim plaColl As New DBObjectCollection
       plaColl.Add(polyline)
 
-      Dim noCollection As DBObjectCollection = Nothing
+      Dim regCol As DBObjectCollection = Nothing
       Try
          ' Create our Region from the provided DBObjectCollection
          ' (which contains our closed Polyline3d)
-         noCollection = Region.CreateFromCurves(plaColl)
-         Dim reg As Region = noCollection(0)
+         regCol = Region.CreateFromCurves(plaColl)
+         Dim reg As Region = regCol(0)
          Dim pnt As New Point3d(AxisPoint.x, AxisPoint.y, AxisPoint.z)
          Dim vct As New Vector3d(Axisdir.x, Axisdir.y, Axisdir.z)
          solergebnis = New Solid3d()
          solergebnis.Revolve(reg, pnt, vct, angle)
          reg.Dispose()
       Finally
-         If noCollection IsNot Nothing Then
-            For Each r As DBObject In noCollection
+         If regCol IsNot Nothing Then
+            For Each r As DBObject In regCol
                r.Dispose()
             Next
          End If
@@ -151,12 +151,12 @@ Module Draw3Dobjects
       Dim zuTrans As New Solid3d
       Dim pntCenter As Point3d
       Dim rohrlen As Double
-      Dim intDX, intDY, intDZ As Double
+      Dim dx, dy, dz As Double
 
       Dim Radius As Double = diameter / 2
-      intDX = EndPoint.x - StartPoint.x
-      intDY = EndPoint.y - StartPoint.y
-      intDZ = EndPoint.z - StartPoint.z
+      dx = EndPoint.x - StartPoint.x
+      dy = EndPoint.y - StartPoint.y
+      dz = EndPoint.z - StartPoint.z
 
       rohrlen = CalcFuncs3D.XYZDistance(StartPoint, EndPoint)
       If Abs(rohrlen) < 0.001 Then zuTrans.Dispose() : Return Nothing
@@ -169,10 +169,10 @@ Module Draw3Dobjects
       TransformObjFuncs.MoveObject(zuTrans, pntCenter.X, pntCenter.Y, pntCenter.Z)
 
       Dim matrix(3, 3) As Double
-      intDX = EndPoint.x - StartPoint.x
-      intDY = EndPoint.y - StartPoint.y
-      intDZ = EndPoint.z - StartPoint.z
-      TransformMatrixFuncs.GetAlignZMatrix(matrix, intDX, intDY, intDZ)
+      dx = EndPoint.x - StartPoint.x
+      dy = EndPoint.y - StartPoint.y
+      dz = EndPoint.z - StartPoint.z
+      TransformMatrixFuncs.GetAlignZMatrix(matrix, dx, dy, dz)
 
       ' Matrix3d takes the 16 entries row by row, hence the index i * 4 + ii.
       Dim oneDarray(15) As Double
@@ -195,7 +195,7 @@ Module Draw3Dobjects
    Public Function PlaKonZyl(StartPoint As TypeDefs.Vector, EndPoint As TypeDefs.Vector, Dstart As Double, Dend As Double)
 
       Dim rohrlen As Double
-      Dim intDX, intDY, intDZ As Double
+      Dim dx, dy, dz As Double
 
       Dim alpha As Double
       rohrlen = CalcFuncs3D.XYZDistance(StartPoint, EndPoint)
@@ -214,11 +214,11 @@ Module Draw3Dobjects
       solergebnis.Extrude(reg, rohrlen, alpha)
       Dim matrix(3, 3) As Double
 
-      intDX = EndPoint.x - StartPoint.x
-      intDY = EndPoint.y - StartPoint.y
-      intDZ = EndPoint.z - StartPoint.z
+      dx = EndPoint.x - StartPoint.x
+      dy = EndPoint.y - StartPoint.y
+      dz = EndPoint.z - StartPoint.z
 
-      TransformMatrixFuncs.GetAlignZMatrix(matrix, intDX, intDY, intDZ)
+      TransformMatrixFuncs.GetAlignZMatrix(matrix, dx, dy, dz)
 
       Dim oneDarray(15) As Double
       Dim i, ii As Integer
