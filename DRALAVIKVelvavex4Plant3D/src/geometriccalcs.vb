@@ -50,23 +50,23 @@ Module geometriccalcs
       Dim a As Double
       Dim b As Double
       Dim c As Double
-      Dim wurz As Double
+      Dim rQuadrat As Double
 
       ' This is an exact test: when py equals n the outputs stay untouched. Values that differ
       ' only slightly pass through and are divided by their small difference.
       If py - n = 0 Then calc_schnittpunkte = False : Exit Function
 
-      wurz = Math.nmQuadrat(r)
+      rQuadrat = Math.nmQuadrat(r)
       c = 1 + Math.nmQuadrat((px - m) / (py - n))
-      b = -(2 * m + 2 * ((wurz - Math.nmQuadrat(m) + px * m) / (py - n)) * ((px - m) / (py - n)))
-      a = Math.nmQuadrat(m) - wurz + Math.nmQuadrat((wurz - Math.nmQuadrat(m) + px * m) / (py - n))
+      b = -(2 * m + 2 * ((rQuadrat - Math.nmQuadrat(m) + px * m) / (py - n)) * ((px - m) / (py - n)))
+      a = Math.nmQuadrat(m) - rQuadrat + Math.nmQuadrat((rQuadrat - Math.nmQuadrat(m) + px * m) / (py - n))
 
       X1 = (-b + Math.nmWurzel(Math.nmQuadrat(b) - 4 * a * c)) / (2 * c)
       x2 = (-b - Math.nmWurzel(Math.nmQuadrat(b) - 4 * a * c)) / (2 * c)
 
       ' Each y from the tangent line through P, so a point below the centre keeps its side.
-      Y1 = (wurz - (px - m) * (X1 - m)) / (py - n) + n
-      y2 = (wurz - (px - m) * (x2 - m)) / (py - n) + n
+      Y1 = (rQuadrat - (px - m) * (X1 - m)) / (py - n) + n
+      y2 = (rQuadrat - (px - m) * (x2 - m)) / (py - n) + n
       calc_schnittpunkte = True
    End Function
 
