@@ -475,7 +475,7 @@ Module BlockGroup_Utils
                 ' followed by its value in the next item. Signs are dropped, so -300 and 300 give
                 ' the same name.
                 While rbb.MoveNext
-                    If rbb.Current.TypeCode = 1000 Then
+                    If rbb.Current.TypeCode = DxfCode.ExtendedDataAsciiString Then
                         If rbb.Current.Value = "PartNo" Then
                             rbb.MoveNext()
                             PartNo = rbb.Current.Value
@@ -779,7 +779,7 @@ Module BlockGroup_Utils
         If grp Is Nothing Then Return IsBlockDralavikSupport(SupportName)
         If grp.XData IsNot Nothing Then
             For Each x As TypedValue In grp.XData
-                If x.TypeCode = 1001 AndAlso x.Value.ToString = xDataFuncs.appName_Support Then Return True
+                If x.TypeCode = DxfCode.ExtendedDataRegAppName AndAlso x.Value.ToString = xDataFuncs.appName_Support Then Return True
             Next
         End If
         Return False
@@ -826,7 +826,7 @@ Module BlockGroup_Utils
                                 Dim a As Short = x.TypeCode
                                 Dim b As Object = x.Value
                                 LogAndPrint("TypedVale [" & a.ToString & ", " & b.ToString & "]")
-                                If a = 1001 Then
+                                If a = DxfCode.ExtendedDataRegAppName Then
                                     'code 1001 and string value: application name
                                     If b.ToString = xDataFuncs.appName_Support Then
                                         LogAndPrint(">>>>>>>>>> APPLICATION NAME 'DRALAVIK_SUPPORT' FOUND !!! <<<<<<<<<<<<")
@@ -866,7 +866,7 @@ Module BlockGroup_Utils
                     Dim a As Short = x.TypeCode
                     Dim b As Object = x.Value
                     LogAndPrint("TypedVale [" & a.ToString & ", " & b.ToString & "]")
-                    If a = 1001 Then
+                    If a = DxfCode.ExtendedDataRegAppName Then
                         'code 1001 and string value: application name
                         If b.ToString = xDataFuncs.appName_Part Then
                             LogAndPrint(">>>>>>>>>> APPLICATION NAME 'DRALAVIK_PART' FOUND !!! <<<<<<<<<<<<")

@@ -172,36 +172,36 @@ Partial Module xDataFuncs
     Public Sub initXDataArray4Part()
         ' The name must be registered in the drawing before the XData can be set.
         AddRegAppTableRecord(appName_Part)
-        xDataArray = New TypedValue() {New TypedValue(1001, appName_Part)}
+        xDataArray = New TypedValue() {New TypedValue(DxfCode.ExtendedDataRegAppName, appName_Part)}
     End Sub
 
     Public Sub initXDataArray4Support()
         AddRegAppTableRecord(appName_Support)
-        xDataArray = New TypedValue() {New TypedValue(1001, appName_Support)}
+        xDataArray = New TypedValue() {New TypedValue(DxfCode.ExtendedDataRegAppName, appName_Support)}
     End Sub
 
     Public Sub AddString2XdataArray(name As String, value As String)
         ReDim Preserve xDataArray(UBound(xDataArray) + 2)
-        xDataArray(UBound(xDataArray) - 1) = New TypedValue(1000, name)
-        xDataArray(UBound(xDataArray)) = New TypedValue(1000, value)
+        xDataArray(UBound(xDataArray) - 1) = New TypedValue(DxfCode.ExtendedDataAsciiString, name)
+        xDataArray(UBound(xDataArray)) = New TypedValue(DxfCode.ExtendedDataAsciiString, value)
     End Sub
 
     Public Sub AddDouble2XdataArray(name As String, value As Double)
         ReDim Preserve xDataArray(UBound(xDataArray) + 2)
-        xDataArray(UBound(xDataArray) - 1) = New TypedValue(1000, name)
-        xDataArray(UBound(xDataArray)) = New TypedValue(1040, value)
+        xDataArray(UBound(xDataArray) - 1) = New TypedValue(DxfCode.ExtendedDataAsciiString, name)
+        xDataArray(UBound(xDataArray)) = New TypedValue(DxfCode.ExtendedDataReal, value)
     End Sub
 
     Public Sub AddInt2XdataArray(name As String, value As Integer)
         ReDim Preserve xDataArray(UBound(xDataArray) + 2)
-        xDataArray(UBound(xDataArray) - 1) = New TypedValue(1000, name)
-        xDataArray(UBound(xDataArray)) = New TypedValue(1071, value)
+        xDataArray(UBound(xDataArray) - 1) = New TypedValue(DxfCode.ExtendedDataAsciiString, name)
+        xDataArray(UBound(xDataArray)) = New TypedValue(DxfCode.ExtendedDataInteger32, value)
     End Sub
 
     Public Sub AddPoint3D2XdataArray(name As String, value As Point3d)
         ReDim Preserve xDataArray(UBound(xDataArray) + 2)
-        xDataArray(UBound(xDataArray) - 1) = New TypedValue(1000, name)
-        xDataArray(UBound(xDataArray)) = New TypedValue(1010, value)
+        xDataArray(UBound(xDataArray) - 1) = New TypedValue(DxfCode.ExtendedDataAsciiString, name)
+        xDataArray(UBound(xDataArray)) = New TypedValue(DxfCode.ExtendedDataXCoordinate, value)
     End Sub
 
 #End Region
