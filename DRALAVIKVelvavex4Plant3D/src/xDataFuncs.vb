@@ -72,10 +72,9 @@ Partial Module xDataFuncs
                 If BlockPos <> -99999 Then
                     AddDouble2XdataArray("BlockPos", BlockPos)
                 End If
-                Dim resPart As ResultBuffer = New ResultBuffer(xDataArray)
                 ' The entity must be open for write. This sets the data for the application named
                 ' in the buffer, and that name must already be registered in the drawing.
-                part.XData = resPart
+                part.XData = New ResultBuffer(xDataArray)
             End If
 
         Catch ex As Exception
@@ -140,8 +139,7 @@ Partial Module xDataFuncs
     Public Function XdataForDralavikSupport(SupportGeneratedBy As String) As ResultBuffer
         ' This rebuilds the shared array, replacing anything built before.
         SetXDataArray(SupportGeneratedBy)
-        Dim res As ResultBuffer = New ResultBuffer(xDataArray)
-        Return res
+        Return New ResultBuffer(xDataArray)
     End Function
 
 
@@ -174,36 +172,36 @@ Partial Module xDataFuncs
     Public Sub initXDataArray4Part()
         ' The name must be registered in the drawing before the XData can be set.
         AddRegAppTableRecord(appName_Part)
-        xDataArray = New TypedValue() {New TypedValue(1001, appName_Part)}
+        xDataArray = New TypedValue() {New TypedValue(DxfCode.ExtendedDataRegAppName, appName_Part)}
     End Sub
 
     Public Sub initXDataArray4Support()
         AddRegAppTableRecord(appName_Support)
-        xDataArray = New TypedValue() {New TypedValue(1001, appName_Support)}
+        xDataArray = New TypedValue() {New TypedValue(DxfCode.ExtendedDataRegAppName, appName_Support)}
     End Sub
 
     Public Sub AddString2XdataArray(name As String, value As String)
         ReDim Preserve xDataArray(UBound(xDataArray) + 2)
-        xDataArray(UBound(xDataArray) - 1) = New TypedValue(1000, name)
-        xDataArray(UBound(xDataArray)) = New TypedValue(1000, value)
+        xDataArray(UBound(xDataArray) - 1) = New TypedValue(DxfCode.ExtendedDataAsciiString, name)
+        xDataArray(UBound(xDataArray)) = New TypedValue(DxfCode.ExtendedDataAsciiString, value)
     End Sub
 
     Public Sub AddDouble2XdataArray(name As String, value As Double)
         ReDim Preserve xDataArray(UBound(xDataArray) + 2)
-        xDataArray(UBound(xDataArray) - 1) = New TypedValue(1000, name)
-        xDataArray(UBound(xDataArray)) = New TypedValue(1040, value)
+        xDataArray(UBound(xDataArray) - 1) = New TypedValue(DxfCode.ExtendedDataAsciiString, name)
+        xDataArray(UBound(xDataArray)) = New TypedValue(DxfCode.ExtendedDataReal, value)
     End Sub
 
     Public Sub AddInt2XdataArray(name As String, value As Integer)
         ReDim Preserve xDataArray(UBound(xDataArray) + 2)
-        xDataArray(UBound(xDataArray) - 1) = New TypedValue(1000, name)
-        xDataArray(UBound(xDataArray)) = New TypedValue(1071, value)
+        xDataArray(UBound(xDataArray) - 1) = New TypedValue(DxfCode.ExtendedDataAsciiString, name)
+        xDataArray(UBound(xDataArray)) = New TypedValue(DxfCode.ExtendedDataInteger32, value)
     End Sub
 
     Public Sub AddPoint3D2XdataArray(name As String, value As Point3d)
         ReDim Preserve xDataArray(UBound(xDataArray) + 2)
-        xDataArray(UBound(xDataArray) - 1) = New TypedValue(1000, name)
-        xDataArray(UBound(xDataArray)) = New TypedValue(1010, value)
+        xDataArray(UBound(xDataArray) - 1) = New TypedValue(DxfCode.ExtendedDataAsciiString, name)
+        xDataArray(UBound(xDataArray)) = New TypedValue(DxfCode.ExtendedDataXCoordinate, value)
     End Sub
 
 #End Region
