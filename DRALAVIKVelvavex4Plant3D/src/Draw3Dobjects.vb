@@ -263,7 +263,6 @@ Module Draw3Dobjects
 
 
       Dim myAxis As Vector3d
-      Dim cent2 As Point3d
       Dim myCol As DBObjectCollection
       Dim midCenter As Point3d
       Dim revCenter As Point3d = New Point3d(Center.x, Center.y, Center.z)

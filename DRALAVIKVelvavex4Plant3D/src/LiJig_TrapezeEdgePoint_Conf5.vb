@@ -107,7 +107,6 @@ Public Class LiJig_TrapezeEdgePoint_Conf5
         'the monitored point is only shown; Sampler keeps the last sampled point in lastpt
         Dim monitoredPt As Point3d = e.Context.ComputedPoint
         Try
-            Dim _SelPt As Point3d
             '   GET SUPPORTS ORIENTATION VECTOR BY CROSS PRODUCT 
             Dim Y_Dir As Vector3d = Vector3d.ZAxis.CrossProduct(m_SupportOri)
             ' This matrix maps world points into a support frame: origin at the pipe centre, X

@@ -118,8 +118,8 @@ Module LiType12
         '''# LiType12(91)
         '''# Haengekette und Rohrschelle gleicher Artikel
         '''################################################################################
-        Dim mLI11 As TypeStructs.TYPE11 : Dim mLAh As TypeStructs.TYPE12_9
-        Dim mPosVektor(7) As TypeDefs.Vector : Dim mAnzahlKetten As Integer : Dim strLiArtikel11 As String : Dim i As Integer : Dim mSoli As Autodesk.AutoCAD.DatabaseServices.Solid3d
+        Dim mLI11 As TypeStructs.TYPE11
+        Dim mPosVektor(7) As TypeDefs.Vector : Dim mAnzahlKetten As Integer : Dim strLiArtikel11 As String : Dim i As Integer
         Dim mSoli2 As Autodesk.AutoCAD.DatabaseServices.Solid3d = Nothing : Dim mKettenAbstand As Double : Dim mSoliKette As Autodesk.AutoCAD.DatabaseServices.Solid3d = Nothing
 
         ' The second character gives the chain count. A non-digit makes CInt throw, and "0" runs
@@ -165,7 +165,7 @@ Module LiType12
         '#Definition Laschenaufnahme der Haengekette bei Oesenausfuehrung (nachfolgend)
         '# Einbaulage: Oesen oben (TYP 12_9)
         Dim mPosVektor(7) As TypeDefs.Vector : Dim mAnzahlKetten As Integer : Dim i As Integer : Dim mSoli As Autodesk.AutoCAD.DatabaseServices.Solid3d : Dim mSoli2 As Autodesk.AutoCAD.DatabaseServices.Solid3d = Nothing
-        Dim mSoli3 As Autodesk.AutoCAD.DatabaseServices.Solid3d : Dim mLI11 As TypeStructs.TYPE11 : Dim mLi As TypeStructs.TYPE12_9 : Dim mKettenAbstand As Double
+        Dim mLi As TypeStructs.TYPE12_9 : Dim mKettenAbstand As Double
         ' Adds w to mZoffset on every call and stores the chain pitch in HaengerN for
         ' Li_12_haenger.
         mLi = GlobalDbVar.DimDataDb.LiDB_GetType12_9(strLiArtikel)

@@ -57,10 +57,10 @@ Module LiType16
     End Function
 
     Public Function Li_16_15(ByVal strLiArtikel As String) As Autodesk.AutoCAD.DatabaseServices.Solid3d
-        Dim mPosVektor(9) As TypeDefs.Vector : Dim mCount16_15 As Integer : Dim mSoli As Autodesk.AutoCAD.DatabaseServices.Solid3d
+        Dim mPosVektor(9) As TypeDefs.Vector
         Dim mSoliZ As Autodesk.AutoCAD.DatabaseServices.Solid3d
         Dim mSoli2 As Autodesk.AutoCAD.DatabaseServices.Solid3d = Nothing : Dim mSoli3 As Autodesk.AutoCAD.DatabaseServices.Solid3d = Nothing : Dim mL2 As Double : Dim mStutzenabstand As Double
-        Dim mSign1 As Double : Dim mi As Integer : Dim mj As Integer : Dim mNummer As Integer : Dim mLi As TypeStructs.TYPE16_15
+        Dim mi As Integer : Dim mj As Integer : Dim mNummer As Integer : Dim mLi As TypeStructs.TYPE16_15
         Dim mStutzenNr As Double
 
         mLi = GlobalDbVar.DimDataDb.LiDB_GetType16_15(strLiArtikel)

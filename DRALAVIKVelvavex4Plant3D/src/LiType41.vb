@@ -76,7 +76,7 @@ Module LiType41
         Dim eSchnittp(2) As Double
         Dim entArc As Autodesk.AutoCAD.DatabaseServices.Arc
         Dim eta1 As Double, eta2 As Double
-        Dim iteFa As Integer, iteFaMax As Integer = 6 'Anzahl der Flaechen
+        Dim iteFaMax As Integer = 6 'Anzahl der Flaechen
         Dim sPartTmp As Solid3d = Nothing
         '
         Dim li41_3struct As TYPE41_3 = GlobalDbVar.DimDataDb.LiDB_GetType41_3(strLiArtikel)

@@ -45,7 +45,7 @@ Module LiType79
     Public Function Li_79_34_39(ByVal strLiArtikel As String) As Autodesk.AutoCAD.DatabaseServices.Solid3d
         Dim vectors(15) As TypeDefs.Vector
         Dim i, j As Integer
-        Dim PlatteObj, currentObj, DestObj As Autodesk.AutoCAD.DatabaseServices.Solid3d
+        Dim PlatteObj, currentObj As Autodesk.AutoCAD.DatabaseServices.Solid3d
         PlatteObj = Nothing
         currentObj = Nothing
         Dim DimTYPE79_34_39 = DimDataDb.LiDB_GetType79_34_39(strLiArtikel, LiBreiteEing)
@@ -190,7 +190,7 @@ Module LiType79
     Public Function Li_79_15(ByVal strLiArtikel As String) As Autodesk.AutoCAD.DatabaseServices.Solid3d
         Dim vectors(15) As TypeDefs.Vector
         Dim i, j As Integer
-        Dim DestObj, TempObj, TestObj As Autodesk.AutoCAD.DatabaseServices.Solid3d
+        Dim TempObj, TestObj As Autodesk.AutoCAD.DatabaseServices.Solid3d
         Dim old_E As Double
         Dim strTemp = strLiArtikel
         Dim DimTYPE11 As TypeStructs.TYPE11
@@ -382,7 +382,7 @@ Module LiType79
     Public Function Li_79_11(ByVal strLiArtikel As String) As Autodesk.AutoCAD.DatabaseServices.Solid3d
         Dim vectors(15) As TypeDefs.Vector
         Dim i As Integer
-        Dim DestObj, TempObj, TestObj As Autodesk.AutoCAD.DatabaseServices.Solid3d
+        Dim DestObj, TestObj As Autodesk.AutoCAD.DatabaseServices.Solid3d
         Dim DimTYPE79_11 = DimDataDb.LiDB_GetType79_11(strLiArtikel, LiBreiteEing)
 
 
@@ -522,7 +522,7 @@ Module LiType79
         Dim vectors(15) As TypeDefs.Vector
         Dim pos As TypeDefs.Vector
         Dim j As Integer
-        Dim Hänger2, Hänger1, currentObj As Autodesk.AutoCAD.DatabaseServices.Solid3d
+        Dim Hänger2, Hänger1 As Autodesk.AutoCAD.DatabaseServices.Solid3d
         Hänger1 = Nothing
         Hänger2 = Nothing
         Dim old_E, Tmp_E, V1212_E_Mass, old_X As Double
@@ -700,7 +700,7 @@ Module LiType79
     Public Function Li_79_37(ByVal strLiArtikel As String) As Autodesk.AutoCAD.DatabaseServices.Solid3d
         Dim vectors(15) As TypeDefs.Vector
         Dim DimTYPE79_37 = DimDataDb.LiDB_GetType79_37(strLiArtikel, LiBreiteEing)
-        Dim Platte, Nasen As Autodesk.AutoCAD.DatabaseServices.Solid3d
+        Dim Platte As Autodesk.AutoCAD.DatabaseServices.Solid3d
 
         ' When this is set, e from the database replaces LiEMass, and that value places the top of
         ' the angle at -LiEMass.
