@@ -124,7 +124,7 @@ Module LiType12
 
         ' The second character gives the chain count. A non-digit makes CInt throw, and "0" runs
         ' no loop, so the function returns Nothing.
-        mAnzahlKetten = CInt(Mid(strLiArtikel, 2, 1)) - CInt("0")
+        mAnzahlKetten = CInt(Mid(strLiArtikel, 2, 1))
         strLiArtikel11 = "11" + Mid(strLiArtikel, 3, 2) + "15"
         'Haengekette - Abhaengigkeit zur Ein- Auslaufhoehe (=10% + 20humm)
         mKettenAbstand = HaengerN
@@ -173,7 +173,7 @@ Module LiType12
         mPosVektor(0).x = 0
         mPosVektor(0).y = 0
         mPosVektor(0).z = 0
-        mAnzahlKetten = CInt(Mid(strLiArtikel, 2, 1)) - CInt("0")
+        mAnzahlKetten = CInt(Mid(strLiArtikel, 2, 1))
         mZoffset = mZoffset + mLi.w
         'Haengekette - Abhaengigkeit zur Ein- Auslaufhoehe (=10% + 20humm)
         mKettenAbstand = mLi.n

@@ -12,7 +12,7 @@ Module LiType79
     ''' </summary>
     Public Function Li79(ByVal strLiArtikel As String) As Autodesk.AutoCAD.DatabaseServices.Solid3d
 
-        Select Case CInt(Mid(strLiArtikel, 6, 1)) - CInt("0")
+        Select Case CInt(Mid(strLiArtikel, 6, 1))
             Case 1
                 Li79 = Li_79_11(strLiArtikel)
             Case 4
