@@ -50,7 +50,7 @@ Public MustInherit Class CustomClass_Velvavex4AcadAppExt
   ''' MajorVersionNo
   ''' </summary>
   ''' <remarks></remarks>
-  Public MustOverride ReadOnly Property AssembyCompiled4AcadMajorVersion() As Integer
+  Public MustOverride ReadOnly Property AssemblyCompiled4AcadMajorVersion() As Integer
 
 
 #End Region
@@ -109,7 +109,7 @@ Public MustInherit Class CustomClass_Velvavex4AcadAppExt
       My.VelvavexAcadPlugInSettings.Initialize()
 
       ' check that this assembly is designed for the started version of AutoCAD 
-      CheckVersionAndShowConflict(AssembyCompiled4AcadMajorVersion)
+      CheckVersionAndShowConflict(AssemblyCompiled4AcadMajorVersion)
 
       ' The active document's editor is used for the load message; this needs a document open at
       ' load time.
@@ -131,16 +131,16 @@ Public MustInherit Class CustomClass_Velvavex4AcadAppExt
       LogAndPrint("Log file name """ & My.Application.Log.DefaultFileLogWriter.BaseFileName & """")
       LogAndPrint("Full Log file """ & My.Application.Log.DefaultFileLogWriter.FullLogFileName & """")
 
-      Dim myOSVerson As System.OperatingSystem = System.Environment.OSVersion
-      LogAndPrint("OS version info : VersionString : """ & myOSVerson.VersionString & """")
-      LogAndPrint("OS version info : ServicePack   : """ & myOSVerson.ServicePack & """")
-      LogAndPrint("OS version info : Platform      : """ & myOSVerson.Platform.ToString & """")
-      LogAndPrint("OS version info : Build         : """ & myOSVerson.Version.Build.ToString & """")
-      LogAndPrint("OS version info : Major         : """ & myOSVerson.Version.Major.ToString & """")
-      LogAndPrint("OS version info : MajorRevision : """ & myOSVerson.Version.MajorRevision.ToString & """")
-      LogAndPrint("OS version info : Minor         : """ & myOSVerson.Version.Minor.ToString & """")
-      LogAndPrint("OS version info : MinorRevision : """ & myOSVerson.Version.MinorRevision.ToString & """")
-      LogAndPrint("OS version info : Revision      : """ & myOSVerson.Version.Revision.ToString & """")
+      Dim myOSVersion As System.OperatingSystem = System.Environment.OSVersion
+      LogAndPrint("OS version info : VersionString : """ & myOSVersion.VersionString & """")
+      LogAndPrint("OS version info : ServicePack   : """ & myOSVersion.ServicePack & """")
+      LogAndPrint("OS version info : Platform      : """ & myOSVersion.Platform.ToString & """")
+      LogAndPrint("OS version info : Build         : """ & myOSVersion.Version.Build.ToString & """")
+      LogAndPrint("OS version info : Major         : """ & myOSVersion.Version.Major.ToString & """")
+      LogAndPrint("OS version info : MajorRevision : """ & myOSVersion.Version.MajorRevision.ToString & """")
+      LogAndPrint("OS version info : Minor         : """ & myOSVersion.Version.Minor.ToString & """")
+      LogAndPrint("OS version info : MinorRevision : """ & myOSVersion.Version.MinorRevision.ToString & """")
+      LogAndPrint("OS version info : Revision      : """ & myOSVersion.Version.Revision.ToString & """")
       LogAndPrint("-------------------------------------------------------------------------")
 
       Dim acadVersion As Version = acApp.Version

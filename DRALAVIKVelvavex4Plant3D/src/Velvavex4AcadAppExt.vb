@@ -13,7 +13,7 @@ Public Class Velvavex4AcadAppExt
   ''' <summary>
   ''' AutoCAD major version this build is made for: 24 is AutoCAD 2021 to 2024.
   ''' </summary>
-  Public Overrides ReadOnly Property AssembyCompiled4AcadMajorVersion() As Integer
+  Public Overrides ReadOnly Property AssemblyCompiled4AcadMajorVersion() As Integer
     Get
       Return 24
     End Get
