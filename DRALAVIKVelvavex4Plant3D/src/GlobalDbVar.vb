@@ -168,9 +168,8 @@ Partial Module GlobalDbVar
             strPrefix = Left(strArtNo, 2)
             strSuffix = Right(strArtNo, 3)
             strType = strPrefix
-            ' This double negative is true only when the last three characters are "-IP"; that
-            ' suffix wins over every prefix rule below.
-            If Not strSuffix <> "-IP" Then
+            ' The suffix "-IP" wins over every prefix rule below.
+            If strSuffix = "-IP" Then
                 strType = "__IP"
             ElseIf strPrefix = "42" And Mid(strArtNo, 3, 2) = "00" Then
                 strType = strPrefix & "00"
