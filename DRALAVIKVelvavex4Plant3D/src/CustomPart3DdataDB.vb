@@ -11,7 +11,6 @@ Partial Public MustInherit Class CustomPart3DdataDB
 
 #Region "modified VELVAVEX functions"
 
-  ' tag:dbtype
 
 
   '****************************************************************************

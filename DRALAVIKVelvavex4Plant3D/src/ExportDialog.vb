@@ -687,8 +687,8 @@ Err_cbType_SelectedIndexChanged:
 
         ' damit bei beliebigen Artikeln die Werte abgefragt werden
         LiEMass = 0
-        LiKipp = 0              'Class originalvariable not used
-        LiDreh90 = 0            'Class originalvariable not used
+        LiKipp = 0
+        LiDreh90 = 0
         LiRohrDM = 0
         LiBreiteEing = 0
         LiBreiteOrig = 0
