@@ -270,55 +270,55 @@ Module TypeStructs
         Public a, B, s, c, D2, e, F, l, n, O, h As Double
     End Structure
 
-    ' LiDB_GetType49_2 (GlobalDbVar_3DdataDB.vb)
+    ' LiDB_GetType49_2 (GlobalDbVar.Types49To55.vb)
     Public Structure TYPE49_2
         Public TypNr, CAT_METRIC, CAT_IMPERIAL, IS_NUCLEAR As String
         Public E1, a, BB, t, vFF, B, s, c, D2, e, F As Double
     End Structure
 
-    ' LiDB_GetType51 (GlobalDbVar_3DdataDB.vb)
+    ' LiDB_GetType51 (GlobalDbVar.Types49To55.vb)
     Public Structure TYPE51
         Public TypNr, CAT_METRIC, CAT_IMPERIAL, IS_NUCLEAR As String
         Public e, a1, c, B, s, a2, d, D1 As Double
     End Structure
 
-    ' LiDB_GetType52 (GlobalDbVar_3DdataDB.vb)
+    ' LiDB_GetType52 (GlobalDbVar.Types49To55.vb)
     Public Structure TYPE52
         Public TypNr, CAT_METRIC, CAT_IMPERIAL, IS_NUCLEAR As String
         Public e, a1, c, B, s, l, d, D1, D2 As Double
     End Structure
 
-    ' LiDB_GetType53_19 (GlobalDbVar_3DdataDB.vb)
+    ' LiDB_GetType53_19 (GlobalDbVar.Types49To55.vb)
     Public Structure TYPE53_19
         Public TypNr, CAT_METRIC, CAT_IMPERIAL, IS_NUCLEAR As String
         Public c, F, s, l, h, E1, a1, f1, H1, L2, D2, d21, n1 As Double
     End Structure
 
-    ' LiDB_GetType53_29 (GlobalDbVar_3DdataDB.vb)
+    ' LiDB_GetType53_29 (GlobalDbVar.Types49To55.vb)
     Public Structure TYPE53_29
         Public TypNr, CAT_METRIC, CAT_IMPERIAL, IS_NUCLEAR As String
         Public c, F, d, D2, D1, f_s, s, h, a, z, B, g, n, Ages As Double
     End Structure
 
-    ' LiDB_GetType54_19 (GlobalDbVar_3DdataDB.vb)
+    ' LiDB_GetType54_19 (GlobalDbVar.Types49To55.vb)
     Public Structure TYPE54_19
         Public TypNr, CAT_METRIC, CAT_IMPERIAL, IS_NUCLEAR As String
         Public s, l, Rmin, Rmax As Double
     End Structure
 
-    ' LiDB_GetType54_29 (GlobalDbVar_3DdataDB.vb)
+    ' LiDB_GetType54_29 (GlobalDbVar.Types49To55.vb)
     Public Structure TYPE54_29
         Public TypNr, CAT_METRIC, CAT_IMPERIAL, IS_NUCLEAR As String
         Public Sx, l, Rmin, Rmax As Double
     End Structure
 
-    ' LiDB_GetType54_39 (GlobalDbVar_3DdataDB.vb)
+    ' LiDB_GetType54_39 (GlobalDbVar.Types49To55.vb)
     Public Structure TYPE54_39
         Public TypNr, CAT_METRIC, CAT_IMPERIAL, IS_NUCLEAR As String
         Public s, l As Double
     End Structure
 
-    ' LiDB_GetType55 (GlobalDbVar_3DdataDB.vb)
+    ' LiDB_GetType55 (GlobalDbVar.Types49To55.vb)
     Public Structure TYPE55
         Public TypNr, CAT_METRIC, CAT_IMPERIAL, IS_NUCLEAR As String
     End Structure
